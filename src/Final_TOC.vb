@@ -34,7 +34,7 @@ Public Class Final_TOC
     ''' The file in TextBox5 must hold E_CT and TOC, and it is the only workbook saved.
     ''' </summary>
     Public Sub Read_Input()
-        workbook = APP.Workbooks.Open(Main_form.TextBox6.Text)
+        workbook = APP.Workbooks.Open(Main_form.TextBox1.Text)
         workbook.Sheets("TOC_RULE_BOOK").activate()
         ' Excel is shown only while the user picks the template range, then hidden again.
         APP.Visible = True

@@ -43,7 +43,7 @@ Public Class Isolation_point_form
         datestart = Date.Now()
         APP = New Microsoft.Office.Interop.Excel.Application
         APP.DisplayAlerts = False
-        workbook = APP.Workbooks.Open(Main_form.TextBox3.Text)
+        workbook = APP.Workbooks.Open(Main_form.TextBox1.Text)
         workbook1 = APP.Workbooks.Open(Main_form.TextBox4.Text)
         E_CT = workbook1.Worksheets("E_CT")
         PT = workbook.Worksheets("PT")

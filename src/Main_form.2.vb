@@ -23,6 +23,11 @@ Partial Public Class Main_form
     Dim dic2, dic3, dic4 As Dictionary(Of String, String)
     Private APP As Microsoft.Office.Interop.Excel.Application
     Dim datestart As Date
+    Private workbook, workbook1 As Microsoft.Office.Interop.Excel.Workbook
+    Private RTE_LastRow, option_, remaining_track_key As Integer
+    Private exit_track, exit_tracks, temp_track, pnttrack, last_track, point_tracks, Opp_dir, check_track, check_point, track_, comma, LC As String
+    Private diversion, pntracksplit, all_tracks, splitted_track, opposite_trk, temp As String()
+    Private LX As List(Of String)
     Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
     Friend WithEvents TextBox5 As System.Windows.Forms.TextBox
@@ -126,6 +131,17 @@ Partial Public Class Main_form
         Dim obj As New Locking
         obj.READINGFROMEXCEL()
 
+    End Sub
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click             'input file
+        Dim ofd As New OpenFileDialog
+        ofd.Title = "Please Select Input File"
+        ofd.Filter = "Xlsx files (*.xlsx*)|*.xlsx*"
+        ofd.ShowDialog()
+        If ofd.FileName <> "" Then
+            TextBox1.Text = ofd.FileName
+        Else
+            MessageBox.Show("'Input' File Not Selected", "No entry", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End If
     End Sub
     ''' <summary>
     ''' A cancelled dialog leaves FileName empty, and that is reported instead of clearing TextBox4.
