@@ -158,6 +158,72 @@ Partial Public Class Main_form
         End If
     End Sub
 
+    ''' <summary>
+    ''' Reads the input workbook into the dictionaries that Finding_Tracks walks, then writes the
+    ''' E_CT workbook.
+    ''' </summary>
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click             'points and tracks
+        If TextBox1.Text = "" Then
+            MessageBox.Show("Please Select Input File", "No File", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Exit Sub
+        End If
+        dic = New Dictionary(Of String, String)
+        dic1 = New Dictionary(Of Integer, String)
+        dic2 = New Dictionary(Of String, String)
+        dic3 = New Dictionary(Of String, String)
+        dic4 = New Dictionary(Of String, String)
+        LX = New List(Of String)
+        ' close_excel kills only an Excel process started after datestart.
+        datestart = Date.Now
+        APP = New Microsoft.Office.Interop.Excel.Application
+        workbook = APP.Workbooks.Open(TextBox1.Text)
+        Dim RTE As Excel.Worksheet = workbook.Worksheets("RTE")
+        Dim SIG As Excel.Worksheet = workbook.Worksheets("SIG")
+        Dim GEO As Excel.Worksheet = workbook.Worksheets("GEO")
+        Dim PT As Excel.Worksheet = workbook.Worksheets("PT")
+        RTE_LastRow = RTE.Cells(RTE.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
+        ' Row 1 is the heading, so row i is route "R" & i - 1.
+        For i = 2 To RTE_LastRow
+            dic.Add("R" & i - 1 & "_entry", RTE.Cells(i, 2).value)
+            dic.Add("R" & i - 1 & "_exit", RTE.Cells(i, 3).value)
+            dic.Add("R" & i - 1 & "_routebutton", RTE.Cells(i, 4).value)
+            dic.Add("R" & i - 1 & "_bertrk", RTE.Cells(i, 5).value)
+            dic.Add("R" & i - 1 & "_lastovtrk", RTE.Cells(i, 6).value)
+            dic.Add("R" & i - 1 & "_ROUTE_NAME", RTE.Cells(i, 7).value)
+        Next
+        For i = 2 To SIG.Cells(SIG.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
+            dic.Add(SIG.Cells(i, 2).value & "_direction", SIG.Cells(i, 4).value)
+            dic.Add(SIG.Cells(i, 2).value & "_replacement_track", SIG.Cells(i, 5).value)
+        Next
+        point_tracks = ""
+        For i = 2 To GEO.Cells(GEO.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
+            dic.Add(GEO.Cells(i, 2).value & "_L_track", GEO.Cells(i, 3).value)
+            dic.Add(GEO.Cells(i, 2).value & "_R_track", GEO.Cells(i, 4).value)
+            dic.Add(GEO.Cells(i, 2).value & "_lc", GEO.Cells(i, 8).value)
+            dic.Add(GEO.Cells(i, 2).value & "_siding", GEO.Cells(i, 10).value)
+            dic.Add(GEO.Cells(i, 2).value & "_Direction_Change", GEO.Cells(i, 12).value)
+            For Each signal In Split(GEO.Cells(i, 11).value, ",")
+                If signal <> "_" Then dic.Add(signal & "_track", GEO.Cells(i, 2).value)
+            Next
+            ' Point tracks are kept as ",T3,T7" and their points as ",P1,P2".
+            If GEO.Cells(i, 9).value <> "_" Then
+                point_tracks = point_tracks & "," & GEO.Cells(i, 2).value
+                dic4.Add(GEO.Cells(i, 2).value, "," & GEO.Cells(i, 9).value)
+            End If
+        Next
+        For i = 2 To PT.Cells(PT.Rows.Count, 1).End(Excel.XlDirection.xlUp).Row
+            dic.Add(PT.Cells(i, 6).value, PT.Cells(i, 2).value)
+            dic.Add(PT.Cells(i, 7).value, PT.Cells(i, 2).value)
+            dic.Add(PT.Cells(i, 2).value & "_ch", PT.Cells(i, 3).value)
+        Next
+        Label9.Text = "PROGRESS:"
+        Label11.Text = "GENERATING POINTS AND TRACKS"
+        ' Finding_Tracks steps the bar three times a route and four times at the end.
+        ProgressBar1.Value = 0
+        ProgressBar1.Maximum = 3 * (RTE_LastRow - 1) + 4
+        Finding_Tracks()
+    End Sub
+
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim INPUTVALIDATE As New Input_Validation
         INPUTVALIDATE.Input_Val()

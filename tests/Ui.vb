@@ -127,6 +127,16 @@ Public Module Ui
         Return saved
     End Function
 
+    ''' <summary>Makes the E_CT file of input with Button3, under the station name given; returns its path.</summary>
+    Public Function PointsAndTracks(input As String, name As String, Optional ByRef said As List(Of String) = Nothing) As String
+        said = Run(Sub()
+                       Main().TextBox1.Text = input
+                       Main().TextBox10.Text = name
+                       Main().Button3.PerformClick()
+                   End Sub)
+        Return Path.Combine(Folder, "E_CT_" & name & ".xlsx")
+    End Function
+
     ''' <summary>The text of one cell of a workbook the program wrote.</summary>
     Public Function Cell(file As String, sheet As String, address As String) As String
         Using book As New XLWorkbook(file)

@@ -1,0 +1,39 @@
+Public Class PointsAndTracksTests
+
+    <Fact>
+    Public Sub TheStationGivesItsRoutesPointsAndTracks()
+        Dim said As List(Of String) = Nothing
+        Dim file = PointsAndTracks(Station(), "PT1", said)
+        Assert.Equal({"POINTS AND TRACKS GENERATED!!"}, said)
+        Using book As New XLWorkbook(file)
+            Assert.Equal({"E_CT", "TOC"}, book.Worksheets.Select(Function(w) w.Name))
+            Dim sheet = book.Worksheet("E_CT")
+            Dim row = Function(r As Integer) String.Join("|", Enumerable.Range(1, 28).Select(Function(c) sheet.Cell(r, c).GetFormattedString()))
+            Assert.Equal("S.NO", sheet.Cell("A1").GetString())
+            Assert.Equal("INDIRECT_LOCK", sheet.Cell("R2").GetString())
+            Assert.Equal("OVERLAP_ISOLATION", sheet.Cell("I3").GetString())
+            Assert.Equal("1|S1|S3|U3|1A|P1N|P2N|_|_|T2|T3|T5|_|_|CH1|CH2|_|_|_|_|_|_|_|_|_|_|SD1|_", row(4))
+            Assert.Equal("2|S1|S4|U4|1B|P1R|P2R|_|_|T2|T4|T5|_|_|CH1|CH2|_|_|_|_|_|_|_|_|_|_|SD1|_", row(5))
+            Assert.Equal("3|S3|S6|U6|3A|P2N|_|_|_|T5|T6|_|_|_|CH2|_|_|_|_|_|_|_|_|_|LC1|_|SD1|_", row(6))
+            Assert.Equal("7|S11|S8|U6|11A|_|_|_|_|_|T6|_|_|_|_|_|_|_|_|_|_|_|_|_|LC1|_|_|_", row(10))
+            ' Cells hidden under a merged heading hold nothing; every other cell holds a value.
+            Assert.DoesNotContain(sheet.Range("A1:AB10").Cells(), Function(c) c.IsEmpty() And Not c.IsMerged())
+            Assert.Equal("", sheet.Cell("A11").GetString())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ABerthingTrackNoWalkReachesIsAWrongEntry()
+        Dim said As List(Of String) = Nothing
+        Dim file = PointsAndTracks(Station(Sub(book) book.Worksheet("RTE").Cell("E2").Value = "T1"), "PT2", said)
+        Assert.Equal({"Wrong Entry for the Route S1 TO S3"}, said)
+        Assert.False(IO.File.Exists(file))
+    End Sub
+
+    <Fact>
+    Public Sub NoInputFileAsksForOne()
+        Dim said As List(Of String) = Nothing
+        PointsAndTracks("", "PT3", said)
+        Assert.Equal({"Please Select Input File"}, said)
+    End Sub
+End Class
