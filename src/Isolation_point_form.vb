@@ -93,6 +93,7 @@ Public Class Isolation_point_form
         ListBox4.SelectedItem = Nothing
         ListBox5.SelectedItem = Nothing
         ListBox4.Items.Clear()
+        points_ = ""
 
         For i = 2 To PT_LastRow
             ' The leading and trailing commas keep empty or single-entry cells splittable. Every
@@ -109,7 +110,7 @@ Public Class Isolation_point_form
             Next a
             ' Wrapping the name in commas matches whole entries only, so "P1" is not found inside
             ' ",P12,".
-            If InStr(points_, "," & PT.Cells(i, 2).value & ",") = 0 Then
+            If InStr(points_ & ",", "," & PT.Cells(i, 2).value & ",") = 0 Then
 
                 ListBox4.Items.Add(PT.Cells(i, 2).value)
             End If
