@@ -170,6 +170,7 @@ Partial Public Class Locking
 
         INDIRECTLOCK()
         DIRECT_LOCKING()
+        E_CT.UsedRange.Replace("", "_") 'To Replace White Space with '_'
         CLOSEEXCEL()
     End Sub
 End Class

@@ -137,6 +137,15 @@ Public Module Ui
         Return Path.Combine(Folder, "E_CT_" & name & ".xlsx")
     End Function
 
+    ''' <summary>Fills the lock columns of the E_CT file with Button6; returns what was said.</summary>
+    Public Function Locking(input As String, file As String) As List(Of String)
+        Return Run(Sub()
+                       Main().TextBox1.Text = input
+                       Main().TextBox4.Text = file
+                       Main().Button6.PerformClick()
+                   End Sub)
+    End Function
+
     ''' <summary>The text of one cell of a workbook the program wrote.</summary>
     Public Function Cell(file As String, sheet As String, address As String) As String
         Using book As New XLWorkbook(file)

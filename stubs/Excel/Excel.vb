@@ -271,7 +271,7 @@ Public Class Range
         End Set
     End Property
 
-    ''' <summary>An empty cell reads Nothing; a text written with a leading apostrophe is kept without it.</summary>
+    ''' <summary>An empty cell reads Nothing; a text written with a leading apostrophe is kept without it, and an empty text empties the cell.</summary>
     Public Property Value As Object
         Get
             Dim v = Xl.FirstCell().Value
@@ -282,11 +282,10 @@ Public Class Range
             Return v.ToString()
         End Get
         Set(value As Object)
-            If value Is Nothing Then
+            If value Is Nothing OrElse CStr(value) = "" OrElse CStr(value) = "'" Then
                 Xl.Value = Blank.Value
             ElseIf TypeOf value Is String Then
-                Dim s = CStr(value)
-                Xl.Value = If(s.StartsWith("'"), s.Substring(1), s)
+                Xl.Value = If(CStr(value).StartsWith("'"), CStr(value).Substring(1), CStr(value))
             ElseIf TypeOf value Is Boolean Then
                 Xl.Value = CBool(value)
             ElseIf TypeOf value Is Date Then
