@@ -11,7 +11,7 @@ Public Class MainFormTests
                 Assert.Same(Main(), form)
                 Main().Show()
                 Assert.True(Main().Visible)
-                Assert.Equal("", Main().TextBox1.Text)
+                Assert.Equal("A_TOC", Main().Text)
             End Sub)
     End Sub
 
