@@ -104,15 +104,14 @@ Partial Public Class Locking
             dic.Add(GEO.Cells(i, 2).value & "_Direction_Change", GEO.Cells(i, 12).value)
             ' "_" means no neighbour; the walks test these keys against "".
             For Each k In {3, 4, 5, 6}
-                tracks = GEO.Cells(i, k).value
-                If tracks = "_" Then tracks = ""
-                dic.Add(GEO.Cells(i, 2).value & Choose(k - 2, "_L_track", "_R_track", "_L_F_track", "_R_F_track"), tracks)
+                Dim neighbour As String = GEO.Cells(i, k).value
+                If neighbour = "_" Then neighbour = ""
+                dic.Add(GEO.Cells(i, 2).value & Choose(k - 2, "_L_track", "_R_track", "_L_F_track", "_R_F_track"), neighbour)
             Next
             For Each signal In Split(GEO.Cells(i, 11).value, ",")
                 If signal <> "_" Then dic.Add(signal & "_track", GEO.Cells(i, 2).value)
             Next
         Next
-        tracks = ""
         For i = 2 To PT_LastRow
             dic.Add(PT.Cells(i, 6).value, PT.Cells(i, 2).value)
             dic.Add(PT.Cells(i, 7).value, PT.Cells(i, 2).value)
