@@ -202,7 +202,7 @@ Public Class Worksheet
 
     Public ReadOnly Property Rows As Range
         Get
-            Return New Range(Me, Cells.Xl, 1)
+            Return Cells.Rows
         End Get
     End Property
 
