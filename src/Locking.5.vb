@@ -321,7 +321,7 @@ Partial Public Class Locking
                             SET_ROUTE_CHANGE_DIRECTION()
                             If dic(tck + Set_Route_From_track_dir) <> "" Then
                                 If InStr(dic(tck + Set_Route_From_track_dir), ",") Then
-                                    For Each expanded_track In Split(dic(tck + Check_Route_From_track_dir), ",")
+                                    For Each expanded_track In Split(dic(tck + Set_Route_From_track_dir), ",")
                                         expanded_array = Split(expanded_track, "WHEN")
                                         expanded_tracks = expanded_tracks & "^" & expanded_array(0)
                                         If Not expanded_array.GetUpperBound(0) = 0 Then
@@ -351,7 +351,7 @@ Partial Public Class Locking
                                 End If
                             Else
                                 If InStr(dic(tck + Set_Route_Dir), ",") Then
-                                    For Each expanded_track In Split(dic(tck + Check_Route_Dir), ",")
+                                    For Each expanded_track In Split(dic(tck + Set_Route_Dir), ",")
                                         expanded_array = Split(expanded_track, "WHEN")
                                         expanded_tracks = expanded_tracks & "^" & expanded_array(0)
                                         If Not expanded_array.GetUpperBound(0) = 0 Then

@@ -189,7 +189,7 @@ j1:
                                 direction_check()
                                 For Each last_track_S In Split(dic(last_track & Dir), ",")
                                     temparr_L = Split(last_track_S, "WHEN")
-                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) > 1 Then
+                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) = 1 Then
                                         Points_ = Points_ & "," & temparr_L(1)
                                     End If
                                 Next
@@ -211,7 +211,7 @@ j1:
                                 direction_check()
                                 For Each last_track_S In Split(dic(last_track & Dir), ",")
                                     temparr_L = Split(last_track_S, "WHEN")
-                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) > 1 Then
+                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) = 1 Then
                                         Points_ = Points_ & "," & temparr_L(1)
                                     End If
                                 Next
@@ -274,7 +274,7 @@ j1:
                                 For Each last_track_S In Split(dic(last_track & Dir), ",")
 
                                     temparr_L = Split(last_track_S, "WHEN")
-                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) > 1 Then
+                                    If temparr_L(0) = dic(dic("R" & i - 1 & "_exit") & "_replacement_track") And temparr_L.GetUpperBound(0) = 1 Then
                                         Points_ = Points_ & "," & temparr_L(1)
                                     End If
                                 Next

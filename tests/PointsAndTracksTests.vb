@@ -23,6 +23,24 @@ Public Class PointsAndTracksTests
     End Sub
 
     <Fact>
+    Public Sub ARouteThatMetADivergingTrackGetsTheExitSignalsPoint()
+        ' T6 holds a third point P3; route 1C runs S1 to S6 over P1 and P2, then S6's point P3.
+        Dim file = PointsAndTracks(Station(Sub(book)
+                                               book.Worksheet("GEO").Cell("D7").Value = "T7WHENP3N,T8WHENP3R"
+                                               book.Worksheet("GEO").Cell("I7").Value = "P3"
+                                               book.Worksheet("GEO").Cell("A9").InsertData({New Object() {8, "T8", "T6", "END", "_", "_", "_", "_", "_", "_", "_", "_"}})
+                                               book.Worksheet("PT").Cell("A4").InsertData({New Object() {3, "P3", "CH3", "", "T6", "P3N", "P3R"}})
+                                               book.Worksheet("RTE").Cell("A9").InsertData({New Object() {8, "S1", "S6", "U6", "T6", "_", "1C", "_"}})
+                                           End Sub), "PT4")
+        Using book As New XLWorkbook(file)
+            Dim sheet = book.Worksheet("E_CT")
+            Dim rows = sheet.RowsUsed().Where(Function(r) r.Cell("E").GetString() = "1C").ToList()
+            Assert.Equal({"P1N,P2N,P3N", "P1R,P2R,P3N"}, rows.Select(Function(r) r.Cell("F").GetString()))
+            Assert.All(rows, Sub(r) Assert.Equal("CH1,CH2,CH3", r.Cell("O").GetString()))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ABerthingTrackNoWalkReachesIsAWrongEntry()
         Dim said As List(Of String) = Nothing
         Dim file = PointsAndTracks(Station(Sub(book) book.Worksheet("RTE").Cell("E2").Value = "T1"), "PT2", said)
