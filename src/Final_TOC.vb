@@ -16,6 +16,10 @@ Public Class Final_TOC
     ''' in it, and Close_excel quits it.
     ''' </summary>
     Dim APP As New Excel.Application
+    ''' <summary>
+    ''' Initialised after APP, so datestart and dateend bracket the start of this object's Excel.
+    ''' </summary>
+    Dim dateend As Date = Date.Now
     Dim STN, RTE, GEO, SIG, PT, E_CT, LOCKING_DEF, error_sht, Rule_book, TOC As Excel.Worksheet
     Dim E_CT_LastRow, SIG_LastRow, Rulebook_LastRow, route_number, column_id, PT_LastRow, RTE_LastRow, GEO_LastRow, d, lock_route_column As Integer
     Dim all_routes As New List(Of String)
@@ -120,13 +124,14 @@ Public Class Final_TOC
         Me.dic.Add("Sig_type3", Me.SIG.Cells(4, 8).value)
         Me.dic.Add("Sig_3", Me.SIG.Cells(4, 9).value)
         ' E_CT route data starts on row 4. Route names in column E must be unique; a repeat shows
-        ' a message and calls Close_excel.
+        ' a message, calls Close_excel and stops.
         For i = 4 To E_CT_LastRow
             If all_routes.Contains(Me.E_CT.Cells(i, 5).value) = False Then
                 all_routes.Add(Me.E_CT.Cells(i, 5).value)
             Else
                 MessageBox.Show("Route " & Me.E_CT.Cells(i, 5).value & " is Repeated")
                 Close_excel()
+                Exit Sub
             End If
         Next i
 
@@ -1355,12 +1360,11 @@ Public Class Final_TOC
         workbook.Close(False)
         workbook1.Close(False)
         APP.Quit()
-        Dim dateend As Date = Date.Now()
         ' Quit may leave the process running, so the process is also looked up by name.
         Dim EXCELProcess() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("EXCEL")
         Dim procs As System.Diagnostics.Process
         For Each procs In EXCELProcess
-            ' The process is chosen by start time, between this object's creation and now. The
+            ' The process is chosen by start time, within this object's creation of APP. The
             ' first one found in that window is ended, and the loop stops there.
             If procs.StartTime >= datestart And procs.StartTime <= dateend Then
                 procs.Kill()

@@ -19,7 +19,7 @@ Public Class Input_Validation
     Dim all_route_buttons As New List(Of String)
     Dim all_route As New List(Of String)
     Dim signal_types As New List(Of String)
-    Dim datestart As DateTime
+    Dim datestart, datestop As DateTime
     Dim Error_Present As Boolean
     Dim temp, temp1, temp2 As Array
     Dim dic As New Dictionary(Of String, String)
@@ -32,20 +32,25 @@ Public Class Input_Validation
         End If
         datestart = DateTime.Now
         APP = New Excel.Application
+        datestop = DateTime.Now
         path = Main_form.TextBox1.Text
         workbook = APP.Workbooks.Open(path)
-        STN = workbook.Worksheets("STN")
-        RTE = workbook.Worksheets("RTE")
-        GEO = workbook.Worksheets("GEO")
-        SIG = workbook.Worksheets("SIG")
-        PT = workbook.Worksheets("PT")
-        Errors = workbook.Worksheets("ERRORS")
-        LOCKING_DEF = workbook.Worksheets("LOCKING_DEF")
-        TOC_RULE_BOOK = workbook.Worksheets("TOC_RULE_BOOK")
         Dim count As Boolean
+        Try
+            STN = workbook.Worksheets("STN")
+            RTE = workbook.Worksheets("RTE")
+            GEO = workbook.Worksheets("GEO")
+            SIG = workbook.Worksheets("SIG")
+            PT = workbook.Worksheets("PT")
+            Errors = workbook.Worksheets("ERRORS")
+            LOCKING_DEF = workbook.Worksheets("LOCKING_DEF")
+            TOC_RULE_BOOK = workbook.Worksheets("TOC_RULE_BOOK")
+        Catch ex As Exception
+            count = True
+        End Try
         x = 2
-        ' count becomes True when any sheet name falls outside the eight listed here. The workbook
-        ' is then closed without running any check.
+        ' count becomes True when one of the eight sheets is missing or any sheet name falls
+        ' outside the eight listed here. The workbook is then closed without running any check.
         For Each ws In workbook.Sheets
             If ws.Name = "STN" Then
             ElseIf ws.Name = "RTE" Then
@@ -100,6 +105,8 @@ Public Class Input_Validation
             all_tracks.Clear()
             all_route_buttons.Clear()
             all_route.Clear()
+            signal_types.Clear()
+            GEO_points = ""
             Error_Present = False
         End If
     End Sub
@@ -450,6 +457,8 @@ Public Class Input_Validation
                             End If
                         End If
                         Dim Track1 = Split(point_, ",")
+                        ' An item without WHEN names no positions to check.
+                        If InStr(temp(0), "WHEN") = 0 Then Track1 = {}
                         For Each point In Track1
                             If dic.ContainsKey(point) = False Then
                                 Error_Present = True
@@ -462,7 +471,7 @@ Public Class Input_Validation
                                 ' from PT column B, and that name must then be a listed point.
                                 point_ = dic(point)
                             End If
-                            If point_ <> "" Then
+                            If dic.ContainsKey(point) And point_ <> "" Then
                                 If all_points.Contains(point_) = False Then
                                     Error_Present = True
                                     Errors.Cells(x, 1).value = "GEO"
@@ -845,15 +854,14 @@ Public Class Input_Validation
         ' found.
         workbook.Close(True)
         APP.Quit()
-        Dim datestop As DateTime = DateTime.Now
         '''''''To Clear Excel Instance from Process List'''''''
         Dim Process() As Process
         Process = System.Diagnostics.Process.GetProcessesByName("EXCEL")
         Dim p As Process
         For Each p In Process
-            ' Kills the first Excel process whose start time lies between datestart and now, taken
-            ' as the instance this run created, because Quit alone can leave it running while COM
-            ' references are still held.
+            ' Kills the first Excel process whose start time lies between datestart and datestop,
+            ' taken around the creation of APP, as the instance this run created, because Quit
+            ' alone can leave it running while COM references are still held.
             If System.DateTime.Compare(p.StartTime, datestart) >= 0 And System.DateTime.Compare(p.StartTime, datestop) <= 0 Then
                 p.Kill()
                 Exit For

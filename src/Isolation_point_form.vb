@@ -21,7 +21,7 @@ Public Class Isolation_point_form
     Private E_CT, PT, GEO As Microsoft.Office.Interop.Excel.Worksheet
     Private E_CT_LastRow, PT_LastRow, GEO_LastRow As Integer
     Private APP As Microsoft.Office.Interop.Excel.Application
-    Private datestart As Date
+    Private datestart, dateclose As Date
     Private points_, temp As String
     Dim all_tracks As New List(Of String)
     ''' <summary>
@@ -39,9 +39,10 @@ Public Class Isolation_point_form
     Public Sub Open_list()
         If Main_form.TextBox1.Text = "" Then MessageBox.Show("Please Select Input File", "No File", MessageBoxButtons.OK, MessageBoxIcon.Warning) : Exit Sub
         If Main_form.TextBox4.Text = "" Then MessageBox.Show("Please Select E_CT File", "No File", MessageBoxButtons.OK, MessageBoxIcon.Warning) : Exit Sub
-        ' close_excel uses this time to pick out the Excel process started here.
+        ' close_excel uses these times to pick out the Excel process started here.
         datestart = Date.Now()
         APP = New Microsoft.Office.Interop.Excel.Application
+        dateclose = Date.Now()
         APP.DisplayAlerts = False
         workbook = APP.Workbooks.Open(Main_form.TextBox1.Text)
         workbook1 = APP.Workbooks.Open(Main_form.TextBox4.Text)
@@ -208,7 +209,7 @@ Public Class Isolation_point_form
 
     End Sub
     ''' <summary>
-    ''' Quit alone can leave EXCEL.EXE running. The process started between Open_list and now is
+    ''' Quit alone can leave EXCEL.EXE running. The process started while Open_list created APP is
     ''' taken to be the one this form opened, and only the first match is killed.
     ''' </summary>
     Public Sub close_excel()
@@ -216,9 +217,6 @@ Public Class Isolation_point_form
         workbook.Close()
         workbook1.Close()
         APP.Quit()
-
-        Dim dateclose As Date
-        dateclose = Date.Now()
 
         Dim p() As Process = Process.GetProcessesByName("EXCEL")
         For Each ps As Process In p
@@ -338,14 +336,12 @@ Public Class Isolation_point_form
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
         If ListBox6.SelectedIndex >= 0 Then
-            ' The three passes remove a middle, a last and a first entry. For example, in "A,B,C",
+            ' The entry is cut out as a whole name between commas. For example, in "A,B,C",
             ' removing B gives "A,C", removing C gives "A,B", and removing A gives "B,C". A sole
-            ' entry matches no pass, so the count test below resets that cell.
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value, "," & ListBox6.SelectedItem & ",", ","))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value, "," & ListBox6.SelectedItem, ""))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value, ListBox6.SelectedItem & ",", ""))
+            ' entry leaves the cell empty, so the count test below resets that cell.
+            E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value = Replace("," & E_CT.Cells((ListBox1.SelectedIndex + 4), 8).value & ",", "," & ListBox6.SelectedItem & ",", ",").Trim(","c)
             ' The entry is mapped back to its point so the point can be offered again.
-            point_to_add = dic.Item(ListBox6.SelectedItem)
+            point_to_add = If(ListBox6.SelectedItem = "_", "_", dic.Item(ListBox6.SelectedItem))
             If point_to_add <> "_" Then ListBox4.Items.Add(point_to_add)
             ListBox6.Items.RemoveAt(ListBox6.SelectedIndex)
             ' An emptied list is stored as "_" rather than an empty cell.
@@ -356,11 +352,9 @@ Public Class Isolation_point_form
         End If
 
         If ListBox2.SelectedIndex >= 0 Then
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value, "," & ListBox2.SelectedItem & ",", ","))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value, "," & ListBox2.SelectedItem, ""))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value, ListBox2.SelectedItem & ",", ""))
+            E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value = Replace("," & E_CT.Cells((ListBox1.SelectedIndex + 4), 9).value & ",", "," & ListBox2.SelectedItem & ",", ",").Trim(","c)
 
-            point_to_add = dic.Item(ListBox2.SelectedItem)
+            point_to_add = If(ListBox2.SelectedItem = "_", "_", dic.Item(ListBox2.SelectedItem))
             If point_to_add <> "_" Then ListBox4.Items.Add(point_to_add)
             ListBox2.Items.RemoveAt(ListBox2.SelectedIndex)
             If ListBox2.Items.Count = 0 Then
@@ -381,6 +375,7 @@ Public Class Isolation_point_form
         Dim point_to_add As Object
         If ListBox6.SelectedIndex >= 0 Then
             For Each point_to_add In ListBox6.Items
+                If point_to_add = "_" Then Continue For
                 point_to_add = dic.Item(point_to_add)
                 ListBox4.Items.Add(point_to_add)
             Next
@@ -390,6 +385,7 @@ Public Class Isolation_point_form
         End If
         If ListBox2.SelectedIndex >= 0 Then
             For Each point_to_add In ListBox2.Items
+                If point_to_add = "_" Then Continue For
                 point_to_add = dic.Item(point_to_add)
                 ListBox4.Items.Add(point_to_add)
             Next
@@ -471,15 +467,13 @@ Public Class Isolation_point_form
     End Sub
 
     ''' <summary>
-    ''' Uses the same three-pass removal as Button2_Click. A "_" placeholder is not returned to the
+    ''' Uses the same whole-name removal as Button2_Click. A "_" placeholder is not returned to the
     ''' available tracks.
     ''' </summary>
     Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
 
         If ListBox7.SelectedIndex >= 0 Then
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value, "," & ListBox7.SelectedItem & ",", ","))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value, "," & ListBox7.SelectedItem, ""))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value, ListBox7.SelectedItem & ",", ""))
+            E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value = Replace("," & E_CT.Cells((ListBox1.SelectedIndex + 4), 13).value & ",", "," & ListBox7.SelectedItem & ",", ",").Trim(","c)
             If ListBox7.SelectedItem <> "_" Then
                 ListBox8.Items.Add(ListBox7.SelectedItem)
             End If
@@ -491,9 +485,7 @@ Public Class Isolation_point_form
         End If
 
         If ListBox3.SelectedIndex >= 0 Then
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value, "," & ListBox3.SelectedItem & ",", ","))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value, "," & ListBox3.SelectedItem, ""))
-            E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value = (Replace(E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value, ListBox3.SelectedItem & ",", ""))
+            E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value = Replace("," & E_CT.Cells((ListBox1.SelectedIndex + 4), 14).value & ",", "," & ListBox3.SelectedItem & ",", ",").Trim(","c)
             If ListBox3.SelectedItem <> "_" Then
                 ListBox8.Items.Add(ListBox3.SelectedItem)
             End If
@@ -518,7 +510,7 @@ Public Class Isolation_point_form
 
         If ListBox7.SelectedIndex >= 0 Then
             For Each item1 In ListBox7.Items
-                ListBox8.Items.Add(item1)
+                If item1 <> "_" Then ListBox8.Items.Add(item1)
             Next
             ListBox7.Items.Clear()
             ListBox7.Items.Add("_")
@@ -526,7 +518,7 @@ Public Class Isolation_point_form
         End If
         If ListBox3.SelectedIndex >= 0 Then
             For Each item2 In ListBox3.Items
-                ListBox8.Items.Add(item2)
+                If item2 <> "_" Then ListBox8.Items.Add(item2)
             Next
             ListBox3.Items.Clear()
             ListBox3.Items.Add("_")

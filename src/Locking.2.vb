@@ -9,9 +9,10 @@ Partial Public Class Locking
         Main_form.ProgressBar1.Maximum = E_CT_LastRow - 3
         Main_form.Refresh()
 
-        ' Clears columns R to X of the output rows so that values from an earlier run do not
-        ' remain where this run writes nothing.
+        ' Clears columns R to X and AB of the output rows so that values from an earlier run do
+        ' not remain where this run writes nothing.
         E_CT.Range("R4:X1000").ClearContents()
+        E_CT.Range("AB4:AB1000").ClearContents()
 
         For I = 4 To E_CT_LastRow 'R1 RANGE HTB_HTB
             Main_form.Label11.Text = "CHECKING INDIRECT LOCK ROUTES FOR " + dic("R" + CStr(I - 3) + "_name") + " ROUTE"
@@ -32,10 +33,11 @@ Partial Public Class Locking
                         point = dic(point_name + "_nor")
                     End If
                     For J = 4 To E_CT_LastRow 'R1 RANGE HTB_HTB
-                        ' InStr returns a position, and any nonzero value counts as True.
-                        If InStr(dic("R" + CStr(J - 2) + "_point"), point) Then 'locks
+                        ' InStr returns a position, and any nonzero value counts as True. The
+                        ' commas around each list make only whole names match.
+                        If InStr("," + dic("R" + CStr(J - 2) + "_point") + ",", "," + point + ",") Then 'locks
                             ' Skips a route that is already listed, so each name is added once.
-                            If InStr(INDIRECT_LOCK, dic("R" + CStr(J - 3) + "_name")) Then
+                            If InStr("," + INDIRECT_LOCK + ",", "," + dic("R" + CStr(J - 3) + "_name") + ",") Then
                             Else
                                 If INDIRECT_LOCK = "" Then
                                     INDIRECT_LOCK = dic("R" + CStr(J - 3) + "_name")

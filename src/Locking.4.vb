@@ -72,14 +72,12 @@ Partial Public Class Locking
           ' An entry of a multi-entry frontier is first swapped for its neighbour. A single entry
           ' already holds the neighbour value, possibly with branches.
           If InStr(track, "^") <> 0 And Not point = "END" Then
+            direction_change_track = point
+            CHECK_ROUTE_CHANGE_DIRECTION()
             If dic(point + Check_Route_From_track_dir) <> "" Then
-              direction_change_track = point
-              CHECK_ROUTE_CHANGE_DIRECTION()
               point = (dic(point + Check_Route_From_track_dir))
             Else
               If point <> "END" Then
-                direction_change_track = point
-                CHECK_ROUTE_CHANGE_DIRECTION()
                 point = (dic(point + Check_Route_Dir))
               End If
             End If
@@ -87,6 +85,8 @@ Partial Public Class Locking
 
 
           If InStr(point, ",") <> 0 Then
+            ' Each entry's alternatives start without the previous entry's match.
+            found_overshoot = False
             For Each c2 In Split(point, ",")
               temp = Split(c2, "WHEN")
               ' tracks gathers every branch target once, using "^name^" as the key. It feeds the
@@ -95,7 +95,8 @@ Partial Public Class Locking
 
               ' GetUpperBound is used as a Boolean here, so the branch runs only when the entry
               ' has a WHEN part. For example, "T5WHENP3#T4" gives temp = {"T5", "P3#T4"},
-              ' point_check = "P3" and from_track_to_check = "T4".
+              ' point_check = "P3" and from_track_to_check = "T4". An entry without WHEN empties
+              ' point_check, so no earlier entry's condition is tested for it.
               If temp.GetUpperBound(0) Then
                 If InStr(temp(1), "#") Then
                   from_track = Split(temp(1), "#")
@@ -104,7 +105,8 @@ Partial Public Class Locking
                 Else
                   point_check = temp(1)
                 End If
-
+              Else
+                point_check = ""
               End If
 
               If InStr(point_check, "$") Then

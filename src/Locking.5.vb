@@ -79,20 +79,21 @@ Partial Public Class Locking
                     ' has to be looked up. With a single entry, temp2 already holds the looked-up
                     ' successor value.
                     If InStr(temp2, "^") <> 0 And tck <> "END" Then
+                        direction_change_track = tck
+                        SET_ROUTE_CHANGE_DIRECTION()
                         If dic(tck + Set_Route_From_track_dir) <> "" Then
-                            direction_change_track = tck
-                            SET_ROUTE_CHANGE_DIRECTION()
                             tck = dic(tck + Set_Route_From_track_dir)
                         ElseIf tck <> "END" Then
-                            direction_change_track = tck
-                            SET_ROUTE_CHANGE_DIRECTION()
                             tck = dic(tck + Set_Route_Dir)
                         End If
                     End If
                     ' A comma means the entry lists alternatives shaped as TRACK, TRACKWHENPOINTS
                     ' or TRACKWHENPOINTS#FROMTRACK. For "T5WHENP1$P2#T3", temp(0) is "T5",
-                    ' point_check is "P1$P2" and from_track_to_check is "T3".
+                    ' point_check is "P1$P2" and from_track_to_check is "T3". A plain TRACK empties
+                    ' point_check.
                     If InStr(tck, ",") Then
+                        ' Each entry's alternatives start without the previous entry's match.
+                        y = False
                         For Each txt In Split(tck, ",")
                             temp = Split(txt, "WHEN")
                             ' Every alternative is recorded wrapped in "^" so the InStr test
@@ -110,6 +111,8 @@ Partial Public Class Locking
                                 Else
                                     point_check = temp(1)
                                 End If
+                            Else
+                                point_check = ""
                             End If
 
                             ' With "$", every listed point has to be in the check or set route

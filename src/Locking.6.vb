@@ -190,17 +190,15 @@ Partial Public Class Locking
         End If
     End Sub
     Public Sub CLOSEEXCEL()
-        Dim dt As DateTime = DateTime.Now()
         'CLOSE Exported excel workbooks
         workbook1.Save()
         workbook.Close(False)
         workbook1.Close(False)
         APP.Quit()
-        Dim starttime As DateTime = DateTime.Now()
         Dim arr() As System.Diagnostics.Process = System.Diagnostics.Process.GetProcessesByName("EXCEL")
         For Each p As System.Diagnostics.Process In arr
             ' Kills at most one EXCEL process, and only one whose start time falls between the two
-            ' timestamps taken around the close.
+            ' timestamps taken around the start of APP.
             If p.StartTime >= dt And p.StartTime <= starttime Then
                 p.Kill()
                 Exit For

@@ -457,7 +457,7 @@ j:
                 ' the point names of each track, and each entry is added once.
                 For Each route_track In Split(Mid(dic2("R" & i - 1 & ov & "tracks" & option_), 2), ",")
                     If route_track <> "" Then
-                        If InStr(point_tracks, "," & route_track) <> 0 Then
+                        If InStr(point_tracks & ",", "," & route_track & ",") <> 0 Then
                             For Each point_name In Split(Mid(dic4(route_track), 2), ",")
                                 If InStr(points_in_route, point_name) <> 0 Then
                                     For Each route_point In Split(Mid(points_in_route, 2), ",")
@@ -646,10 +646,11 @@ j2:         '###################################################################
 
                 If dic("R" & route_no - 1 & "_lastovtrk") <> "_" And ov <> "ov" Then
                     ' When route and overlap have the same number of options, the overlap is
-                    ' written starting on the row of the first route option, because x is not
-                    ' advanced before the jump.
+                    ' written after the last route option, starting again on the row of the first
+                    ' route option, because x is moved back before the jump.
                     If dic("R" & route_no - 1 & "ov") = dic("R" & route_no - 1 & "") Then
-                        If dic("R" & route_no - 1 & "_lastovtrk") <> "_" And ov <> "ov" Then
+                        If dic("R" & route_no - 1 & "_lastovtrk") <> "_" And ov <> "ov" And option_ = dic("R" & route_no - 1 & "") Then
+                            x = x - option_ + 1
                             option_ = 1
                             ov = "ov"
                             GoTo j2

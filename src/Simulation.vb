@@ -89,17 +89,18 @@ Public Class Simulation
         ' erases it.
         Dim g As Graphics = targetPnl.CreateGraphics()
         g.DrawImage(CType(e.Data.GetData(DataFormats.Bitmap), Image), New Point(x, y))
+        g.Dispose()
     End Sub
 
     Private Sub Panel2_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel2.MouseWheel
-        If Panel2.Bounds.Contains(e.Location) Then
+        If Panel2.ClientRectangle.Contains(e.Location) Then
             Dim value As Integer = Panel2.VerticalScroll.Value
             ' Each wheel event moves 20 pixels whatever its delta. For example, a value of 50 with
             ' a positive delta gives 30, and a value of 10 gives 0.
             value -= Math.Sign(e.Delta) * Sensitivity
             value = Math.Max(0, value)       ' min val is 0
-            value = Math.Min(value, Me.VerticalScroll.Maximum)   'max val is max on the scale
-            Panel2.AutoScrollPosition = New Point(Panel2.AutoScrollPosition.X, value)
+            value = Math.Min(value, Panel2.VerticalScroll.Maximum)   'max val is max on the scale
+            Panel2.AutoScrollPosition = New Point(-Panel2.AutoScrollPosition.X, value)
             Panel2.Invalidate()
         End If
     End Sub

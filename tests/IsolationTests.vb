@@ -66,4 +66,59 @@ Public Class IsolationTests
                        End Sub)
         Assert.Equal({"Please Select E_CT File"}, said)
     End Sub
+
+    ''' <summary>Makes the E_CT file of the station (after change) and opens the form on it; returns the E_CT file.</summary>
+    Private Shared Function Opened(name As String, Optional change As Action(Of XLWorkbook) = Nothing) As String
+        Dim input = Station(change)
+        Dim file = PointsAndTracks(input, name)
+        Run(Sub()
+                Main().TextBox1.Text = input
+                Main().TextBox4.Text = file
+                Main().Button11.PerformClick()
+            End Sub)
+        Return file
+    End Function
+
+    <Fact>
+    Public Sub ARemovedFoulingTrackLeavesTheOthersWhole()
+        ' T5 is named T15, so T1 starts the name of another track.
+        Dim file = Opened("ISO2", Sub(book) Rename(book, "T5", "T15"))
+        Run(Sub()
+                Form().ListBox1.SelectedItem = "11A"
+                For Each track In {"T2", "T1", "T15"}
+                    Form().ListBox8.SelectedItem = track
+                    Form().Button8.PerformClick()
+                Next
+                Form().ListBox7.SelectedItem = "T1"
+                Form().Button7.PerformClick()
+                Form().Button4.PerformClick()
+                Form().Close()
+            End Sub, DialogResult.Yes, DialogResult.Yes)
+        Assert.Equal("T2,T15", Cell(file, "E_CT", "M10"))
+    End Sub
+
+    <Fact>
+    Public Sub ThePlaceholderIsNeitherRemovedNorOffered()
+        Opened("ISO3")
+        Run(Sub()
+                Form().ListBox1.SelectedItem = "3A"
+                Form().ListBox6.SelectedIndex = 0
+                Form().Button2.PerformClick()
+                Assert.Equal({"_"}, Items(Form().ListBox6))
+                Form().ListBox6.SelectedIndex = 0
+                Form().Button3.PerformClick()
+                Assert.Equal({"P1"}, Items(Form().ListBox4))
+                Form().Close()
+            End Sub, DialogResult.Yes, DialogResult.No)
+    End Sub
+
+    <Fact>
+    Public Sub TheUsersOwnExcelOutlivesTheForm()
+        Opened("ISO4")
+        Threading.Thread.Sleep(100)
+        Dim excel = UsersExcel()
+        Run(Sub() Form().Close(), DialogResult.Yes)
+        Assert.False(excel.WaitForExit(300))
+        excel.Kill()
+    End Sub
 End Class

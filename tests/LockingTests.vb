@@ -58,4 +58,29 @@ Public Class LockingTests
         Dim said = Locking(Station(), "")
         Assert.Equal({"Please Select E_CT File"}, said)
     End Sub
+
+    <Fact>
+    Public Sub ARerunLeavesNoOverlapLockOfTheRunBefore()
+        Dim input = Station()
+        Dim file = PointsAndTracks(input, "LK5")
+        Locking(input, file)
+        Using book As New XLWorkbook(file)
+            book.Worksheet("E_CT").Cell("L8").Value = "T1"
+            book.Save()
+        End Using
+        Locking(input, file)
+        Assert.Equal("_", Cell(file, "E_CT", "AB4"))
+    End Sub
+
+    <Fact>
+    Public Sub IndirectLocksMatchWholeNames()
+        ' Points 1 and 21 lie N or R, route 1B is named 14A, and 11A isolates point 1 normal.
+        Dim file = Locked("LK6", Sub(book)
+                                     For Each pair In {"P1=1", "P2=21", "P1N=1N", "P1R=1R", "P2N=21N", "P2R=21R", "1B=14A"}
+                                         Rename(book, pair.Split("="c)(0), pair.Split("="c)(1))
+                                     Next
+                                 End Sub, "H10=1N")
+        Assert.Equal("14A,4A,8B", Cell(file, "E_CT", "R4"))
+        Assert.Equal("14A,8B", Cell(file, "E_CT", "R10"))
+    End Sub
 End Class

@@ -54,4 +54,45 @@ Public Class PointsAndTracksTests
         PointsAndTracks("", "PT3", said)
         Assert.Equal({"Please Select Input File"}, said)
     End Sub
+
+    <Fact>
+    Public Sub ATrackNamedLikeTheStartOfAPointTrackIsNoPointTrack()
+        ' T5 is named T31, so T3 starts the name of a point track.
+        Dim said As List(Of String) = Nothing
+        Dim file = PointsAndTracks(Station(Sub(book) Rename(book, "T5", "T31")), "PT5", said)
+        Assert.Equal({"POINTS AND TRACKS GENERATED!!"}, said)
+        Assert.Equal("P1N", Cell(file, "E_CT", "G8"))
+    End Sub
+
+    <Fact>
+    Public Sub TheUsersOwnExcelOutlivesAWrongEntry()
+        Dim excel As Diagnostics.Process = Nothing
+        Dim input = Station(Sub(book) book.Worksheet("RTE").Cell("E2").Value = "T1")
+        Run(Sub()
+                Main().TextBox1.Text = input
+                Main().Button3.PerformClick()
+            End Sub, New Action(Sub() excel = UsersExcel()))
+        Assert.False(excel.WaitForExit(300))
+        excel.Kill()
+    End Sub
+
+    <Fact>
+    Public Sub RouteAndOverlapOptionsOfEqualCountShareRows()
+        ' A second pair of points past T7: P3 on T7 to T8 or T9, and P4 on T10 back to T11.
+        ' Route 1C runs S1 to S6 over P1 and P2, its overlap to T11 over P3 and P4.
+        Dim file = PointsAndTracks(Station(Sub(book)
+                                               book.Worksheet("GEO").Cell("D8").Value = "T8WHENP3N,T9WHENP3R"
+                                               book.Worksheet("GEO").Cell("I8").Value = "P3"
+                                               book.Worksheet("GEO").Cell("A9").InsertData({New Object() {8, "T8", "T7", "T10", "_", "_", "_", "_", "_", "_", "_", "_"},
+                                                                                           New Object() {9, "T9", "T7", "T10", "_", "_", "_", "_", "_", "_", "_", "_"},
+                                                                                           New Object() {10, "T10", "T8WHENP4N,T9WHENP4R", "T11", "_", "_", "_", "_", "P4", "_", "_", "_"},
+                                                                                           New Object() {11, "T11", "T10", "END", "_", "_", "_", "_", "_", "_", "_", "_"}})
+                                               book.Worksheet("PT").Cell("A4").InsertData({New Object() {3, "P3", "CH3", "", "T7", "P3N", "P3R"}, New Object() {4, "P4", "CH4", "", "T10", "P4N", "P4R"}})
+                                               book.Worksheet("RTE").Cell("A9").InsertData({New Object() {8, "S1", "S6", "U6", "T6", "T11", "1C", "1COV"}})
+                                           End Sub), "PT6")
+        Using book As New XLWorkbook(file)
+            Dim rows = book.Worksheet("E_CT").RowsUsed().Where(Function(r) r.Cell("E").GetString() = "1C")
+            Assert.Equal({"P1N,P2N|P3N,P4N|T2,T3,T5|T7,T8,T10", "P1R,P2R|P3R,P4R|T2,T4,T5|T7,T9,T10"}, rows.Select(Function(r) String.Join("|", {"F", "G", "J", "L"}.Select(Function(c) r.Cell(c).GetString()))))
+        End Using
+    End Sub
 End Class

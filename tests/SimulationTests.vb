@@ -1,3 +1,5 @@
+Imports System.Reflection
+
 Public Class SimulationTests
 
     Private Shared Function Form() As A_TOC.Simulation
@@ -27,6 +29,29 @@ Public Class SimulationTests
                     g.CopyFromScreen(Form().Panel2.PointToScreen(New Point(90, 0)), Point.Empty, shot.Size)
                 End Using
                 Assert.Contains(Enumerable.Range(0, 21).SelectMany(Function(x) Enumerable.Range(0, 3).Select(Function(y) shot.GetPixel(x, y))), Function(c) c.R > 200 And c.G < 80 And c.B < 80)
+                Form().Close()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheWheelScrollsThePanelDownToItsEnd()
+        Run(Sub()
+                Main().Button12.PerformClick()
+                Dim far As New PictureBox With {.Bounds = New Rectangle(100, 2000, 16, 16)}
+                Form().Panel2.Controls.Add(far)
+                Dim wheel = GetType(Control).GetMethod("OnMouseWheel", BindingFlags.NonPublic Or BindingFlags.Instance)
+                Dim scrolled = Function(at As Point)
+                                   Form().Panel2.AutoScrollPosition = Point.Empty
+                                   For i = 1 To 10
+                                       wheel.Invoke(Form().Panel2, {New MouseEventArgs(MouseButtons.None, 0, at.X, at.Y, -120)})
+                                   Next
+                                   Return Form().Panel2.VerticalScroll.Value
+                               End Function
+                ' Past the form's own scroll range, and the same over the panel's top left corner.
+                Dim middle = scrolled(New Point(50, 50))
+                Assert.True(middle > Form().VerticalScroll.Maximum)
+                Assert.Equal(middle, scrolled(New Point(1, 1)))
+                Form().Panel2.Controls.Remove(far)
                 Form().Close()
             End Sub)
     End Sub

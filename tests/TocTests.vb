@@ -38,4 +38,29 @@ Public Class TocTests
                        End Sub)
         Assert.Equal({"Please Select E_CT File"}, said)
     End Sub
+
+    <Fact>
+    Public Sub ARepeatedRouteStopsTheToc()
+        Dim input = Station()
+        Dim file = PointsAndTracks(input, "TOC2")
+        Using book As New XLWorkbook(file)
+            book.Worksheet("E_CT").Cell("E5").Value = "1A"
+            book.Save()
+        End Using
+        Assert.Equal({"Obtain Range Object", "Route 1A is Repeated"}, Toc(input, file))
+    End Sub
+
+    <Fact>
+    Public Sub TheUsersOwnExcelOutlivesTheToc()
+        Dim input = Station()
+        Dim file = PointsAndTracks(input, "TOC3")
+        Dim excel As Diagnostics.Process = Nothing
+        Run(Sub()
+                Main().TextBox1.Text = input
+                Main().TextBox5.Text = file
+                Main().Button9.PerformClick()
+            End Sub, "A1:I2", New Action(Sub() excel = UsersExcel()))
+        Assert.False(excel.WaitForExit(300))
+        excel.Kill()
+    End Sub
 End Class

@@ -77,6 +77,11 @@ Public Module Ui
                 Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Said.Add(If(text Is Nothing, f.Text, CStr(text.GetValue(f))))
                 Dim reply = If(Answers.Count > 0, Answers.Dequeue(), DialogResult.OK)
+                ' An action runs while the dialog is open, then the dialog is answered OK.
+                If TypeOf reply Is Action Then
+                    CType(reply, Action)()
+                    reply = DialogResult.OK
+                End If
                 If TypeOf reply Is String Then
                     ' An input box's text box, or a file dialog's file name box.
                     Boxes(f).First(Function(c) TypeOf c Is TextBox OrElse (c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)).Text = CStr(reply)
@@ -125,6 +130,20 @@ Public Module Ui
         Dim saved = Path.Combine(Folder, "station-" & Guid.NewGuid().ToString("N") & ".xlsx")
         book.SaveAs(saved)
         Return saved
+    End Function
+
+    ''' <summary>Renames a track, position or route in every text cell of a station, as a whole name between , $ # and WHEN.</summary>
+    Public Sub Rename(book As XLWorkbook, name As String, newName As String)
+        For Each c In book.Worksheets.SelectMany(Function(w) w.CellsUsed()).Where(Function(t) t.DataType = XLDataType.Text)
+            c.Value = Text.RegularExpressions.Regex.Replace(c.GetString(), "(?<=^|[,$#]|WHEN)" & name & "(?=$|[,$#]|WHEN)", newName)
+        Next
+    End Sub
+
+    ''' <summary>Starts the user's own Excel: a process named EXCEL that sleeps a minute.</summary>
+    Public Function UsersExcel() As Diagnostics.Process
+        Dim excel = Path.Combine(Folder, "EXCEL")
+        If Not File.Exists(excel) Then File.Copy("/bin/sleep", excel)
+        Return Diagnostics.Process.Start(excel, "60")
     End Function
 
     ''' <summary>Makes the E_CT file of input with Button3, under the station name given; returns its path.</summary>

@@ -23,9 +23,28 @@ Public Class ValidationTests
     End Sub
 
     <Fact>
-    Public Sub ASheetBeyondTheEightIsRefused()
+    Public Sub ASheetBeyondTheEightOrAMissingOneIsRefused()
         Dim file = Station(Sub(book) book.AddWorksheet("NOTES"))
         Assert.Equal({"Required Sheets are Not Available in the Input File"}, Validate(file))
+        file = Station(Sub(book) book.Worksheet("ERRORS").Delete())
+        Assert.Equal({"Required Sheets are Not Available in the Input File"}, Validate(file))
+    End Sub
+
+    <Fact>
+    Public Sub APlainTrackListInGeoValidates()
+        Assert.Equal({"Input File is Validated!!"}, Validate(Station(Sub(book) book.Worksheet("GEO").Cell("D3").Value = "T3,T4")))
+    End Sub
+
+    <Fact>
+    Public Sub TheUsersOwnExcelOutlivesTheValidation()
+        Dim excel As Diagnostics.Process = Nothing
+        Dim file = Station()
+        Run(Sub()
+                Main().TextBox1.Text = file
+                Main().Button2.PerformClick()
+            End Sub, New Action(Sub() excel = UsersExcel()))
+        Assert.False(excel.WaitForExit(300))
+        excel.Kill()
     End Sub
 
     <Fact>
