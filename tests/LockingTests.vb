@@ -83,4 +83,27 @@ Public Class LockingTests
         Assert.Equal("14A,4A,8B", Cell(file, "E_CT", "R4"))
         Assert.Equal("14A,8B", Cell(file, "E_CT", "R10"))
     End Sub
+
+    <Fact>
+    Public Sub OvershootWalksFollowABranchWhoseConditionFailsBesideOneWhoseHolds()
+        ' Past T7, P3 leads to T8 or T9; P5 on T8 leads to T10 or T12, P6 on T9 to T13 or T14.
+        ' Route 20A runs S20 to S21 onto T13 and isolates P5 normal, so 3A's overshoot over P5
+        ' holds its condition and the one over P6 does not.
+        Dim file = Locked("LK7", Sub(book)
+                                     book.Worksheet("GEO").Cell("D8").Value = "T8WHENP3N,T9WHENP3R"
+                                     book.Worksheet("GEO").Cell("I8").Value = "P3"
+                                     book.Worksheet("GEO").Cell("A9").InsertData({New Object() {8, "T8", "T7", "T10WHENP5N,T12WHENP5R", "_", "_", "_", "_", "P5", "_", "_", "_"},
+                                                                                 New Object() {9, "T9", "T7", "T13WHENP6N,T14WHENP6R", "_", "_", "_", "_", "P6", "_", "S20", "_"},
+                                                                                 New Object() {10, "T10", "T8", "END", "_", "_", "_", "_", "_", "_", "_", "_"},
+                                                                                 New Object() {11, "T12", "T8", "END", "_", "_", "_", "_", "_", "_", "_", "_"},
+                                                                                 New Object() {12, "T13", "T9", "END", "_", "_", "U13", "_", "_", "_", "S21", "_"},
+                                                                                 New Object() {13, "T14", "T9", "END", "_", "_", "_", "_", "_", "_", "_", "_"}})
+                                     book.Worksheet("PT").Cell("A4").InsertData({New Object() {3, "P3", "CH3", "", "T7", "P3N", "P3R"}, New Object() {4, "P5", "CH5", "", "T8", "P5N", "P5R"}, New Object() {5, "P6", "CH6", "", "T9", "P6N", "P6R"}})
+                                     book.Worksheet("SIG").Cell("A10").InsertData({New Object() {9, "S20", "HOME", "RIGHT", "T13", "RG,DG"}, New Object() {10, "S21", "HOME", "RIGHT", "_", "RG,DG"}})
+                                     book.Worksheet("RTE").Cell("A9").InsertData({New Object() {8, "S20", "S21", "U13", "T13", "_", "20A", "_"}})
+                                 End Sub, "H11=P5N")
+        ' 3A set: its overshoot reaches T13 of 20A. 20A set: 3A's and 4A's overshoots reach T13.
+        Assert.Equal("20A", Cell(file, "E_CT", "U6"))
+        Assert.Equal("3A,4A", Cell(file, "E_CT", "U11"))
+    End Sub
 End Class
