@@ -1,4 +1,3 @@
-Imports System.Runtime.InteropServices.Marshal
 Imports Microsoft.Office.Interop
 Public Class Final_TOC
     Dim dic As New Dictionary(Of String, String)()
@@ -44,7 +43,7 @@ Public Class Final_TOC
         APP.Visible = True
         ' Type 8 makes the input box return a Range object. The user is expected to select it on
         ' the TOC_RULE_BOOK sheet activated just above.
-        rng = CType(APP.Application.InputBox("Select TOC Template range", "Obtain Range Object", Type:=8), Excel.Range)
+        rng = APP.Application.InputBox("Select TOC Template range", "Obtain Range Object", Type:=8)
         APP.Visible = False
         ' Only the address text is kept, for example "$A$1:$Z$3" becomes "A1:Z3". It is later
         ' applied to Rule_book, so the selection must have been made on that sheet.
@@ -265,8 +264,8 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub main()
         Dim x As String
-        Dim point, serial_no, term, term1, term2, term3, term4, term5, term6, element As String
-        Dim lock_route, locks, back_lock, ov_route, ov_route1, combined, ov_track, lock_track, first_a, first_b As String
+        Dim point, term, term1, term2, term3, element As String
+        Dim lock_route, combined, lock_track, first_a, first_b As String
         For Each x In Main_Rule
             ' d is a field counting entries from 1, so list position n goes to column n. It is
             ' reset only at the end of this method.
@@ -537,7 +536,6 @@ Public Class Final_TOC
                 ElseIf point = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
                 ElseIf point = "IN_ROUTE_SIDING" Then
-                    Dim in_rt_tracks As String
                     first_a = ""
                     ' Backlock and berthing tracks are searched together. Unlike BERTHING_TRACKS,
                     ' entries containing "END" are not dropped here, so each listed track must
@@ -559,7 +557,6 @@ Public Class Final_TOC
                     End If
 
                 ElseIf point = "OV_SIDING" Then
-                    Dim in_rt1_tracks As String
                     first_b = ""
                     ' Same rule as IN_ROUTE_SIDING, applied to the overlap tracks only.
                     For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
@@ -657,8 +654,8 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub co()
         Dim x As String
-        Dim point, serial_no, term, term1, term2, term3, term4, term5, term6, element As String
-        Dim lock_route, locks, back_lock, ov_route, ov_route1, combined, ov_track, lock_track, second_a, second_b As String
+        Dim point, term, term1, term2, term3, element As String
+        Dim lock_route, combined, lock_track, second_a, second_b As String
         ' d counts entries from 1 to map list position n to column n, and is reset at the end.
         For Each x In CO_Rule
             d += 1
@@ -911,7 +908,6 @@ Public Class Final_TOC
                 ElseIf point = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
                 ElseIf point = "IN_ROUTE_SIDING" Then
-                    Dim in_rt_tracks As String
                     second_a = ""
                     ' "END" entries are not dropped here, so each track must exist in GEO.
                     For Each element In Split(dic("R" & route_number & "backlock_track") & "," & dic("R" & route_number & "berthing_track"), ",")
@@ -927,7 +923,6 @@ Public Class Final_TOC
                     End If
 
                 ElseIf point = "OV_SIDING" Then
-                    Dim in_rt1_tracks As String
                     second_b = ""
                     For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
                         If elements <> "" And elements <> "_" Then
@@ -1005,8 +1000,8 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub shunt()
         Dim x As String
-        Dim point, serial_no, term, term1, term2, term3, term4, term5, term6, element As String
-        Dim lock_route, locks, back_lock, ov_route, ov_route1, combined, ov_track, lock_track, third_a, third_b As String
+        Dim point, term, term1, term2, term3, element As String
+        Dim lock_route, combined, lock_track, third_a, third_b As String
         ' d counts entries from 1 to map list position n to column n, and is reset at the end.
         For Each x In SH_Rule
             d += 1
@@ -1259,7 +1254,6 @@ Public Class Final_TOC
                 ElseIf point = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
                 ElseIf point = "IN_ROUTE_SIDING" Then
-                    Dim in_rt_tracks As String
                     third_a = ""
                     ' "END" entries are not dropped here, so each track must exist in GEO.
                     For Each element In Split(dic("R" & route_number & "backlock_track") & "," & dic("R" & route_number & "berthing_track"), ",")
@@ -1275,7 +1269,6 @@ Public Class Final_TOC
                     End If
 
                 ElseIf point = "OV_SIDING" Then
-                    Dim in_rt1_tracks As String
                     third_b = ""
                     For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
                         If elements <> "" And elements <> "_" Then

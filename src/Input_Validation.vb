@@ -1,6 +1,4 @@
 Imports Microsoft.Office.Interop
-Imports System.Runtime.InteropServices
-Imports Microsoft.VisualBasic.FileIO
 ''' <summary>
 ''' Checks the workbook named in Main_form.TextBox1 and writes one row per problem to ERRORS,
 ''' holding the sheet name, cell address and message. The chained Validate_ subs share their state

@@ -120,20 +120,16 @@ Public Class Isolation_point_form
 
 
         ListBox6.Items.Clear()
-        Dim route_in As String
         Dim routes_in As String() = Split(E_CT.Cells(ListBox1.SelectedIndex + 4, 8).value, ",")
         For Each w In routes_in
-            route_in = w
-            ListBox6.Items.Add(route_in)
+            ListBox6.Items.Add(w)
         Next w
 
 
         ListBox2.Items.Clear()
-        Dim route_over As String
         Dim routes_over As String() = Split(E_CT.Cells(ListBox1.SelectedIndex + 4, 9).value, ",")
         For Each w In routes_over
-            route_over = w
-            ListBox2.Items.Add(route_over)
+            ListBox2.Items.Add(w)
         Next w
 
         Dim points, track As String
@@ -150,19 +146,15 @@ Public Class Isolation_point_form
         Next
 
         ListBox7.Items.Clear()
-        Dim route_in_fouling As String
         Dim routes_in_fouling As String() = Split(E_CT.Cells(ListBox1.SelectedIndex + 4, 13).value, ",")
         For Each w In routes_in_fouling
-            route_in_fouling = w
-            ListBox7.Items.Add(route_in_fouling)
+            ListBox7.Items.Add(w)
         Next w
 
         ListBox3.Items.Clear()
-        Dim route_over_fouling As String
         Dim routes_over_fouling As String() = Split(E_CT.Cells(ListBox1.SelectedIndex + 4, 14).value, ",")
         For Each w In routes_over_fouling
-            route_over_fouling = w
-            ListBox3.Items.Add(route_over_fouling)
+            ListBox3.Items.Add(w)
         Next w
 
         ListBox5.Items.Clear()

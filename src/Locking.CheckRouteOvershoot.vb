@@ -16,7 +16,7 @@ Partial Public Class Locking
     Dim temp1, point_to_check As String
     Dim T_value As Integer
 
-    Dim track, points, c2, c3, c4, c5, c6, c7, c8, c9, c10, c11, c12, c13 As String
+    Dim track, c2, c3, c5 As String
     Dim point As String
 
 

@@ -1,4 +1,3 @@
-Imports Microsoft.Office.Interop.Excel
 Partial Public Class Locking
     ''' <summary>
     ''' This works out where the check route stands relative to the set route and reads the matching
@@ -165,9 +164,7 @@ Partial Public Class Locking
         ' facing the other way, and as REAR when it ends on the set route's signal or berthing
         ' tracks.
         Dim Trk As String
-        Dim Trk_1 As String
         For Each Trk In Split(Check_Route_signal_track & Check_Route_tracks, ",")       'finding check route track common from set route
-            Trk_1 = Trk
             ' Set_Route_tracks must carry a leading and a trailing comma, such as ",T1,T2,",
             ' because only whole entries are matched; its first and last tracks would otherwise
             ' never be found.

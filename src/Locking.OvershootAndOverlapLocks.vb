@@ -1,4 +1,3 @@
-Imports Microsoft.Office.Interop
 Partial Public Class Locking
     ''' <summary>
     ''' Applies the direction changes listed for direction_change_track to the check route, in list
@@ -168,7 +167,7 @@ Partial Public Class Locking
                 ' locking takes the opposite position of the point named by t.
                 If dic(point + "_nor") = t Then
                     locking = dic(point + "_rev")
-                ElseIf dic(dic(t) + "_rev") = t Then
+                ElseIf dic(point + "_rev") = t Then
                     locking = dic(point + "_nor")
                 End If
                 If InStr("," + Set_Route_points + ",", "," + locking + ",") Then

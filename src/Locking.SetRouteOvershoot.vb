@@ -1,7 +1,5 @@
 Option Explicit On
 
-Imports System.IO.Ports
-
 Partial Public Class Locking
 
 

@@ -1,5 +1,3 @@
-Imports A_TOC.Input_Validation
-Imports A_TOC.Main_form
 Imports Microsoft.Office.Interop
 Partial Public Class Main_form
     Inherits System.Windows.Forms.Form
@@ -230,7 +228,6 @@ Partial Public Class Main_form
     End Sub
 
     Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button11.Click
-        Dim ISO As New Isolation_point_form
         Isolation_point_form.Open_list()
 
     End Sub

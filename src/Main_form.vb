@@ -1,10 +1,4 @@
 Imports Excel = Microsoft.Office.Interop.Excel
-Imports System.Data.OleDb
-Imports System.Object
-Imports System.Math
-Imports System.Runtime.InteropServices
-Imports System.Runtime.InteropServices.Marshal
-Imports System.Drawing
 Partial Public Class Main_form
     Inherits System.Windows.Forms.Form
 
@@ -378,7 +372,7 @@ j1:
             ProgressBar1.Value = ProgressBar1.Value + 1
             ' Shows progress as a percentage with one decimal place. For example, 37 of 120 steps
             ' shows "30.8%".
-            Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+            Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         Next
 
         For i = 2 To RTE_LastRow
@@ -508,7 +502,7 @@ j:
             End If
             ov = ""
             ProgressBar1.Value = ProgressBar1.Value + 1
-            Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+            Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         Next
         '####################Writing all Lists and Dictionaries to an Excle Sheet#################################
         workbook1 = APP.Workbooks.Add()
@@ -675,7 +669,7 @@ j2:         '###################################################################
             End If
             ov = ""
             ProgressBar1.Value = ProgressBar1.Value + 1
-            Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+            Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         Next
         '################################Solving of problem of LC,SP,TC,OV######################################
 
@@ -787,7 +781,7 @@ j2:         '###################################################################
             LC = ""
         Next
         ProgressBar1.Value = ProgressBar1.Value + 1
-        Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+        Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
 
         E_CT.Range("A1:AB" & E_CT_Last_Row).VerticalAlignment = Excel.Constants.xlCenter
         E_CT.Range("A1:AB" & E_CT_Last_Row).HorizontalAlignment = Excel.Constants.xlCenter
@@ -809,17 +803,17 @@ j2:         '###################################################################
         E_CT.UsedRange.Replace("", "_") 'To Replace White Space with '_'
 
         ProgressBar1.Value = ProgressBar1.Value + 1
-        Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+        Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         ' The input workbook is closed without saving. All values needed from it are already held
         ' in the dictionaries.
         workbook.Close(False)
         workbook1.Save()
         workbook1.Close()
         ProgressBar1.Value = ProgressBar1.Value + 1
-        Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+        Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         close_excel()
         ProgressBar1.Value = ProgressBar1.Value + 1
-        Label10.Text = CStr(Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1)) & "%"
+        Label10.Text = Math.Round(ProgressBar1.Value / ProgressBar1.Maximum * 100, 1) & "%"
         ProgressBar1.Value = ProgressBar1.Maximum
         Label10.Text = "100%"
         MessageBox.Show("POINTS AND TRACKS GENERATED!!")

@@ -32,8 +32,7 @@ Public Class Simulation
     End Sub
 
     Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim c, idx As Integer
-        c = Panel2.Controls.Count
+        Dim idx As Integer
         wid = 100
         For i = 0 To 6
             pic = New PictureBox()  'Creating picture
@@ -59,8 +58,7 @@ Public Class Simulation
     End Sub
 
     Private Sub Simulation_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim tempi As Image = Image.FromFile("D:\12qw3.png")
-        Button1.Image = tempi
+        Button1.Image = Image.FromFile("D:\12qw3.png")
         Panel2.AllowDrop = True
         ' These handlers have no Handles clause, so they must be attached here.
         AddHandler Button1.MouseDown, AddressOf Button1_MouseDown
