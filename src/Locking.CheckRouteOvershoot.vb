@@ -12,27 +12,27 @@ Partial Public Class Locking
     Dim item As String
     Dim found_overshoot As Boolean
 
-    Dim check_points_, c15 As Array
+    Dim check_points_, from_point_array As Array
     Dim temp1, point_to_check As String
     Dim T_value As Integer
 
-    Dim track, c2, c3, c5 As String
-    Dim point As String
+    Dim track, branch, route_point, expanded_track As String
+    Dim entry As String
 
 
     temp1 = "" : point_to_check = ""
 
     ' The direction flips at each LTR or RTL marker along the route. A value can match only one of
     ' the two tests, so their order does not matter.
-    For Each point In Split(Check_Route_tracks, ",")
-      If point <> "" Then
-        If dic(point + "_Direction_Change") <> "_" Then
+    For Each entry In Split(Check_Route_tracks, ",")
+      If entry <> "" Then
+        If dic(entry + "_Direction_Change") <> "_" Then
 
-          If Check_Route_Direction = "LEFT" And dic(point + "_Direction_Change") = "LTR" Then
+          If Check_Route_Direction = "LEFT" And dic(entry + "_Direction_Change") = "LTR" Then
             Check_Route_Direction = "RIGHT"
           End If
 
-          If Check_Route_Direction = "RIGHT" And dic(point + "_Direction_Change") = "RTL" Then
+          If Check_Route_Direction = "RIGHT" And dic(entry + "_Direction_Change") = "RTL" Then
             Check_Route_Direction = "LEFT"
           End If
 
@@ -67,28 +67,28 @@ Partial Public Class Locking
     For T_value = 1 To no_of_tracks_to_be_checked
       track = Check_Route_current_track
       Check_Route_current_track = ""
-      For Each point In Split(track, "^")
-        If point <> "" Then
+      For Each entry In Split(track, "^")
+        If entry <> "" Then
           ' An entry of a multi-entry frontier is first swapped for its neighbour. A single entry
           ' already holds the neighbour value, possibly with branches.
-          If InStr(track, "^") <> 0 And Not point = "END" Then
-            direction_change_track = point
+          If InStr(track, "^") <> 0 And Not entry = "END" Then
+            direction_change_track = entry
             CHECK_ROUTE_CHANGE_DIRECTION()
-            If dic(point + Check_Route_From_track_dir) <> "" Then
-              point = (dic(point + Check_Route_From_track_dir))
+            If dic(entry + Check_Route_From_track_dir) <> "" Then
+              entry = (dic(entry + Check_Route_From_track_dir))
             Else
-              If point <> "END" Then
-                point = (dic(point + Check_Route_Dir))
+              If entry <> "END" Then
+                entry = (dic(entry + Check_Route_Dir))
               End If
             End If
           End If
 
 
-          If InStr(point, ",") <> 0 Then
+          If InStr(entry, ",") <> 0 Then
             ' Each entry's alternatives start without the previous entry's match.
             found_overshoot = False
-            For Each c2 In Split(point, ",")
-              temp = Split(c2, "WHEN")
+            For Each branch In Split(entry, ",")
+              temp = Split(branch, "WHEN")
               ' tracks gathers every branch target once, using "^name^" as the key. It feeds the
               ' no-match fallback after the loop.
               If InStr(tracks, "^" & temp(0) & "^") = 0 Then tracks = tracks & "^" & temp(0) & "^"
@@ -111,10 +111,10 @@ Partial Public Class Locking
 
               If InStr(point_check, "$") Then
 
-                For Each c3 In Split(point_check, "$")
+                For Each route_point In Split(point_check, "$")
                   ' An entry matches only if it appears in either list as ",name,". The last entry
                   ' of each list therefore only matches if the list ends with a comma.
-                  If InStr("," + Check_Route_points, "," + c3 + ",") <> 0 Or InStr("," + Set_Route_points, "," + c3 + ",") <> 0 Then
+                  If InStr("," + Check_Route_points, "," + route_point + ",") <> 0 Or InStr("," + Set_Route_points, "," + route_point + ",") <> 0 Then
                   Else
                     ' A "$" condition holds only if every listed point is in one of the route
                     ' point lists. A single missing point blocks the branch. The flag is cleared
@@ -290,28 +290,28 @@ Partial Public Class Locking
             End If
           Else
             ' "END" as a plain neighbour closes this path without adding anything.
-            If point = "END" Then Continue For
+            If entry = "END" Then Continue For
 
-            Check_Route_overshoot_tracks = Check_Route_overshoot_tracks & "," & point
+            Check_Route_overshoot_tracks = Check_Route_overshoot_tracks & "," & entry
             ' With a single-entry frontier, the next step is resolved now. A neighbour with
             ' branches collapses to the last branch whose condition holds; otherwise all branch
             ' targets are queued.
             If InStr(track, "^") = 0 Then
 
-              direction_change_track = point
+              direction_change_track = entry
               CHECK_ROUTE_CHANGE_DIRECTION()
-              If dic(point + Check_Route_From_track_dir) <> "" Then
-                If InStr(dic(point + Check_Route_From_track_dir), ",") Then
-                  For Each c5 In Split(dic(point + Check_Route_From_track_dir), ",")
-                    check_points_ = Split(c5, "WHEN")
+              If dic(entry + Check_Route_From_track_dir) <> "" Then
+                If InStr(dic(entry + Check_Route_From_track_dir), ",") Then
+                  For Each expanded_track In Split(dic(entry + Check_Route_From_track_dir), ",")
+                    check_points_ = Split(expanded_track, "WHEN")
                     temp1 = temp1 + "^" & check_points_(0)
                     If check_points_.GetUpperBound(0) Then
-                      c15 = Split(check_points_(1), "#")
+                      from_point_array = Split(check_points_(1), "#")
                       ' Only "points#from_track" conditions are tested here. The from-track must
                       ' already be an overshoot track or the last route track.
-                      If c15.GetUpperBound(0) Then
-                        If InStr("," + Check_Route_points, "," & c15(0) & ",") <> 0 Or InStr("," + Set_Route_points, "," & c15(0) & ",") <> 0 Then
-                          If InStr("," + Check_Route_overshoot_tracks + "," + Check_Route_Last_Track + ",", "," & c15(1) & ",") Then
+                      If from_point_array.GetUpperBound(0) Then
+                        If InStr("," + Check_Route_points, "," & from_point_array(0) & ",") <> 0 Or InStr("," + Set_Route_points, "," & from_point_array(0) & ",") <> 0 Then
+                          If InStr("," + Check_Route_overshoot_tracks + "," + Check_Route_Last_Track + ",", "," & from_point_array(1) & ",") Then
                             point_to_check = check_points_(0)
                             found_item = True
                           End If
@@ -330,13 +330,13 @@ Partial Public Class Locking
                   temp1 = "" : point_to_check = "" : found_item = False
 
                 Else
-                  Check_Route_current_track = Check_Route_current_track + "^" + dic(point + Check_Route_From_track_dir)
+                  Check_Route_current_track = Check_Route_current_track + "^" + dic(entry + Check_Route_From_track_dir)
                 End If
 
               Else
-                If InStr(dic(point + Check_Route_Dir), ",") Then
-                  For Each c5 In Split(dic(point + Check_Route_Dir), ",")
-                    check_points_ = Split(c5, "WHEN")
+                If InStr(dic(entry + Check_Route_Dir), ",") Then
+                  For Each expanded_track In Split(dic(entry + Check_Route_Dir), ",")
+                    check_points_ = Split(expanded_track, "WHEN")
                     temp1 = temp1 + "^" & check_points_(0)
                     If check_points_.GetUpperBound(0) Then
                       If InStr("," + Check_Route_points, "," & check_points_(1) & ",") <> 0 Or InStr("," + Set_Route_points, "," & check_points_(1) & ",") <> 0 Then
@@ -354,19 +354,19 @@ Partial Public Class Locking
                   temp1 = "" : point_to_check = "" : found_item = False
 
                 Else
-                  Check_Route_current_track = Check_Route_current_track + "^" + dic(point + Check_Route_Dir)
+                  Check_Route_current_track = Check_Route_current_track + "^" + dic(entry + Check_Route_Dir)
                 End If
               End If
             Else
               ' With several frontier entries, this one is queued as it is. The next pass resolves
               ' its neighbour at the top of the loop.
-              direction_change_track = point
+              direction_change_track = entry
               CHECK_ROUTE_CHANGE_DIRECTION()
 
-              If dic(point + Check_Route_From_track_dir) <> "" Then
-                Check_Route_current_track = Check_Route_current_track + "^" + tracks + "^" + point
+              If dic(entry + Check_Route_From_track_dir) <> "" Then
+                Check_Route_current_track = Check_Route_current_track + "^" + tracks + "^" + entry
               Else
-                Check_Route_current_track = Check_Route_current_track + "^" + tracks + "^" + point
+                Check_Route_current_track = Check_Route_current_track + "^" + tracks + "^" + entry
               End If
             End If
           End If

@@ -171,7 +171,7 @@ Partial Public Class Locking
                 Check_Route_type = ""
                 ' The helpers write into these shared fields, so they are cleared before the next
                 ' check route.
-                Check_Route_type1 = ""
+                Check_Route_relation = ""
                 Check_Route_Column = 0
                 Set_Route_signal_track_final = ""
                 Set_Route_overshoot_tracks = ""
@@ -214,7 +214,7 @@ Partial Public Class Locking
             End If
             ' Every accumulator is emptied here so that no route's list runs into the next row.
             ov_lock_routes = ""
-            Check_Route_type1 = ""
+            Check_Route_relation = ""
             Check_Route_type = ""
             Set_Route_row = 0
             Check_Route_Column = 0

@@ -7,7 +7,7 @@ Partial Public Class Locking
     Sub ONROAD_ON_MOVEMENT()
         '==============START OF DIRECTION======================================================================
         If Set_Route_Direction = Check_Route_Direction And Set_Route_Replacement_Track = Check_Route_Replacement_Track Then     'Set and check route in same post and not moving to loop/crossover tracks 
-            Check_Route_type1 = "SAME POST"
+            Check_Route_relation = "SAME POST"
         End If
         Dim Check_Trk As String
         Dim Set_Trk As String
@@ -33,9 +33,9 @@ Partial Public Class Locking
 
         If Check_Route_Exit_Signal <> "_" Then 'finding whether check route is at intermediate start stops   '---------------------CHECK ROUTE--------------------------
             If dic(Check_Route_Exit_Signal & "_track") = dic(Set_Route_signal & "_track") And Set_Route_Direction = Check_Route_Direction Then
-                Check_Route_type1 = "REAR"      'finding check route starting from set signal
+                Check_Route_relation = "REAR"      'finding check route starting from set signal
             ElseIf Check_Route_Last_Track = dic(Set_Route_signal & "_track") And Set_Route_Direction = Check_Route_Direction Then                   'Finding check route starting from set route's last track
-                Check_Route_type1 = "REAR"      'finding check route starting from set route's last track
+                Check_Route_relation = "REAR"      'finding check route starting from set route's last track
             End If
         End If
 
@@ -63,9 +63,9 @@ Partial Public Class Locking
             If dic(Set_Route_Exit_Signal & "_track") = dic(Check_Route_signal & "_track") And Set_Route_Direction = Check_Route_Direction Then 'finding set route starting from check signal
                 ' This runs after the check route tests, so AHEAD replaces a REAR or SAME POST
                 ' result that was set earlier for the same pair.
-                Check_Route_type1 = "AHEAD"
+                Check_Route_relation = "AHEAD"
             ElseIf Set_Route_Last_Track = dic(Check_Route_signal & "_track") And Set_Route_Direction = Check_Route_Direction Then 'FINDING SET ROUTE ending on check last track
-                Check_Route_type1 = "AHEAD"
+                Check_Route_relation = "AHEAD"
             End If
         End If
 
@@ -74,7 +74,7 @@ Partial Public Class Locking
         Set_Route_Direction = dic(Set_Route_signal & "_direction")
         '====================END OF SET ROUTE OPPOSITE MOVEMENT DIRECTION CHANGING ================================================
 
-        If Check_Route_type1 = "" Then 'If above two conditions doesn't satisfies that means set route is moving towards check route
+        If Check_Route_relation = "" Then 'If above two conditions doesn't satisfies that means set route is moving towards check route
             For Each Set_Trk In Split(Set_Route_tracks, ",")
                 If Set_Trk <> "" And Set_Trk = dic(Check_Route_signal & "_track") Then
                     For Each Trk In Split(Set_Route_tracks, ",")
@@ -94,7 +94,7 @@ Partial Public Class Locking
                         End If
                     Next Trk
                     If Check_Route_Direction = Set_Route_Direction Then                'Match with check route actual direction 
-                        Check_Route_type1 = "AHEAD"                           'Finding set route ending on check signal
+                        Check_Route_relation = "AHEAD"                           'Finding set route ending on check signal
                     End If
                 End If
             Next Set_Trk
@@ -114,7 +114,7 @@ Partial Public Class Locking
         ' Columns 2 to 4 hold the SAME POST rules, 5 to 7 the REAR rules and 8 to 10 the AHEAD
         ' rules. In each group the order is MAIN, Calling-On, SHUNT, and a cell value "S" locks
         ' the check route.
-        If Check_Route_type1 = "SAME POST" Then             'finding whether check route at same post
+        If Check_Route_relation = "SAME POST" Then             'finding whether check route at same post
             If Check_Route_type = "MAIN" Then
                 Check_Route_Column = 2
             ElseIf Check_Route_type = "Calling-On" Then
@@ -128,7 +128,7 @@ Partial Public Class Locking
             End If
 
             '=================END OF CHECK ROUTE LOCKING FROM SAME POST================================================
-        ElseIf Check_Route_type1 = "REAR" Then          'finding whether check route is rear stick route
+        ElseIf Check_Route_relation = "REAR" Then          'finding whether check route is rear stick route
             If Check_Route_type = "MAIN" Then
                 Check_Route_Column = 5
             ElseIf Check_Route_type = "Calling-On" Then
@@ -141,7 +141,7 @@ Partial Public Class Locking
             End If
 
             '================END OF REAR STICK CHECK ROUTE LOCKING====================================================================
-        ElseIf Check_Route_type1 = "AHEAD" Then
+        ElseIf Check_Route_relation = "AHEAD" Then
             If Check_Route_type = "MAIN" Then
                 Check_Route_Column = 8
             ElseIf Check_Route_type = "Calling-On" Then
@@ -169,18 +169,18 @@ Partial Public Class Locking
             ' because only whole entries are matched; its first and last tracks would otherwise
             ' never be found.
             If Trk <> "" And InStr(Set_Route_tracks, "," & Trk & ",") Then
-                Collission_track = Trk
+                Collision_track = Trk
                 OPPOSITE_MOVEMENT_DIRECTION_CHANGE()
                 ' Only the first common track decides. If both routes face the same way there, the
                 ' check route is not treated as opposite, and neither AHEAD nor REAR comes from
                 ' this loop.
                 If Set_Route_Direction = Check_Route_Direction Then Exit For
-                Check_Route_type1 = "AHEAD"
+                Check_Route_relation = "AHEAD"
                 Exit For
             End If
         Next Trk
 
-        If Check_Route_type1 <> "AHEAD" Then
+        If Check_Route_relation <> "AHEAD" Then
             ' Sheet rows start at 4 while the dictionary keys start at R1, so row 4 reads
             ' "R1_berthing".
             For GFR_Check_Row = 4 To E_CT_LastRow               'finding berthing track longer than signal track
@@ -196,13 +196,13 @@ Partial Public Class Locking
             Next GFR_Check_Row
 
             If InStr("," & Set_Route_signal_track_final & ",", "," & dic(Check_Route_signal & "_track") & ",") Then  'finding check route ending on set route
-                Check_Route_type1 = "REAR"
+                Check_Route_relation = "REAR"
             End If
             '======================COMMON TRACK END================================================================================
         End If
         ' For opposite movement, columns 18 to 20 hold the AHEAD rules and 15 to 17 the REAR
         ' rules.
-        If Check_Route_type1 = "AHEAD" Then                'finding whether check route is onroad
+        If Check_Route_relation = "AHEAD" Then                'finding whether check route is onroad
             If Check_Route_type = "MAIN" Then
                 Check_Route_Column = 18
             ElseIf Check_Route_type = "Calling-On" Then
@@ -213,7 +213,7 @@ Partial Public Class Locking
             If LOCKING_DEF.Cells(Set_Route_row, Check_Route_Column).value = "S" Then
                 Onroad_opposite_movement_locks_route = Onroad_opposite_movement_locks_route & "," & Check_Route
             End If
-        ElseIf Check_Route_type1 = "REAR" Then
+        ElseIf Check_Route_relation = "REAR" Then
             If Check_Route_type = "MAIN" Then
                 Check_Route_Column = 15
             ElseIf Check_Route_type = "Calling-On" Then
@@ -246,7 +246,7 @@ Partial Public Class Locking
                 End If
                 ' Only direction changes before or on the collision track count. Tracks after the
                 ' collision track are not walked.
-                If Set_Trk = Collission_track Then Exit For
+                If Set_Trk = Collision_track Then Exit For
             End If
         Next Set_Trk
         '----------------------------------CHECK ROUTE DIRECTION CHANGE--------------------------------------------
@@ -260,7 +260,7 @@ Partial Public Class Locking
                         Check_Route_Direction = "LEFT"
                     End If
                 End If
-                If Check_Trk = Collission_track Then Exit For                                'Finding tracks after any track having crossover while cobsidering direction change
+                If Check_Trk = Collision_track Then Exit For                                'Finding tracks after any track having crossover while cobsidering direction change
             End If
         Next Check_Trk
     End Sub

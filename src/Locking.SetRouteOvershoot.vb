@@ -91,7 +91,7 @@ Partial Public Class Locking
                     ' point_check.
                     If InStr(tck, ",") Then
                         ' Each entry's alternatives start without the previous entry's match.
-                        y = False
+                        overshoot_found = False
                         For Each txt In Split(tck, ",")
                             temp = Split(txt, "WHEN")
                             ' Every alternative is recorded wrapped in "^" so the InStr test
@@ -136,7 +136,7 @@ Partial Public Class Locking
                                             ' separable.
                                             If InStr("," + Set_Route_Last_Track + Set_Route_overshoot_tracks + ",", "," + from_track_to_check + ",") Then
                                                 Set_Route_overshoot_tracks = Set_Route_overshoot_tracks & "," & temp(0)
-                                                y = True
+                                                overshoot_found = True
                                                 ' If END is reached while the frontier is still a
                                                 ' single entry, the frontier becomes END and the
                                                 ' walk stops at the next step.
@@ -152,7 +152,7 @@ Partial Public Class Locking
                                             End If
                                         Else
                                             Set_Route_overshoot_tracks = Set_Route_overshoot_tracks & "," & temp(0)
-                                            y = True
+                                            overshoot_found = True
                                             If InStr(Set_Route_current_track, "^") = 0 And temp(0) = "END" Then
                                                 Set_Route_current_track = "END"
                                             End If
@@ -223,7 +223,7 @@ Partial Public Class Locking
                                         If InStr(temp(1), "#") Then
                                             If InStr("," + Set_Route_Last_Track + Set_Route_overshoot_tracks + ",", "," + from_track_to_check + ",") Then
                                                 Set_Route_overshoot_tracks = Set_Route_overshoot_tracks & "," & temp(0)
-                                                y = True
+                                                overshoot_found = True
 
                                                 If InStr(Set_Route_current_track, "^") = 0 And temp(0) = "END" Then
                                                     Set_Route_current_track = "END"
@@ -235,7 +235,7 @@ Partial Public Class Locking
                                             End If
                                         Else
                                             Set_Route_overshoot_tracks = Set_Route_overshoot_tracks & "," & temp(0)
-                                            y = True
+                                            overshoot_found = True
 
                                             If InStr(Set_Route_current_track, "^") = 0 And temp(0) = "END" Then
                                                 Set_Route_current_track = "END"
@@ -301,7 +301,7 @@ Partial Public Class Locking
                         Next
                         from_track_to_check = ""
                         'If an overshoot track was found then don't add the tracks to the route
-                        If Not y Then
+                        If Not overshoot_found Then
                             ' "^T1^^T2^" becomes ",T1,,T2,". The doubled commas still allow the
                             ' comma-wrapped lookups to match whole names.
                             Set_Route_overshoot_tracks = Set_Route_overshoot_tracks + Replace(tracks, "^", ",")
@@ -395,7 +395,7 @@ next_track:
             Next
             ' Reset per step so one step's qualified alternative does not hide the next step's
             ' alternatives.
-            y = False
+            overshoot_found = False
             tracks = ""
 
         Next

@@ -8,7 +8,7 @@ Partial Public Class Locking
     Private Set_Route, Check_Route, Set_Route_signal, Check_Route_signal As String
     Private Set_Route_indirect_locking As String
     Private Set_Route_Direction, Check_Route_Direction, Set_Route_Replacement_Track, Check_Route_Replacement_Track, Check_Route_type As String
-    Private Set_Route_Exit_Signal, Check_Route_Exit_Signal, Set_Route_type, Check_Route_type1 As String
+    Private Set_Route_Exit_Signal, Check_Route_Exit_Signal, Set_Route_type, Check_Route_relation As String
     Private Onroad_on_movement_locks_route As String
     Private Set_Route_tracks, Check_Route_tracks, Set_Route_Berthing_Track, Check_Route_Berthing_Track, Set_Route_signal_track As String
     Private Onroad_opposite_movement_locks_route As String
@@ -26,7 +26,7 @@ Partial Public Class Locking
     Private point_ As String
     Private tracks As String
     Private point_check, from_track_to_check, Check_Route_signal_track As String
-    Private direction_change_track, Collission_track As String
+    Private direction_change_track, Collision_track As String
     Private point_name As String
     Private STN As Microsoft.Office.Interop.Excel.Worksheet
     Private RTE As Microsoft.Office.Interop.Excel.Worksheet
@@ -68,7 +68,7 @@ Partial Public Class Locking
     Dim Set_Route_signal_track_final As String = ""
     Dim temp As Array
     Dim from_track As Array
-    Dim y As Boolean
+    Dim overshoot_found As Boolean
 
     ''' <summary>
     ''' Opens the input workbook (Main_form.TextBox1) and the E_CT workbook (Main_form.TextBox4),
