@@ -20,7 +20,7 @@ Public Class Final_TOC
     ''' </summary>
     Dim dateend As Date = Date.Now
     Dim STN, RTE, GEO, SIG, PT, E_CT, LOCKING_DEF, error_sht, Rule_book, TOC As Excel.Worksheet
-    Dim E_CT_LastRow, SIG_LastRow, Rulebook_LastRow, route_number, column_id, PT_LastRow, RTE_LastRow, GEO_LastRow, d, lock_route_column As Integer
+    Dim E_CT_LastRow, SIG_LastRow, Rulebook_LastRow, route_number, column_id, PT_LastRow, RTE_LastRow, GEO_LastRow, rule_column, lock_route_column As Integer
     Dim all_routes As New List(Of String)
     Dim all_routes_with_ov As New List(Of String)
     Dim template_range, point_number, points_, To_write, tracks, lock_routes, check_routes As String
@@ -264,30 +264,30 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub main()
         Dim x As String
-        Dim point, term, term1, term2, term3, element As String
-        Dim lock_route, combined, lock_track, first_a, first_b As String
+        Dim keyword, term, element As String
+        Dim berthing_track, combined, route, sidings, ov_sidings As String
         For Each x In Main_Rule
-            ' d is a field counting entries from 1, so list position n goes to column n. It is
-            ' reset only at the end of this method.
-            d += 1
-            For Each point In Split(x, ",")
-                column_id = d
-                If point = "SERIAL_NUMBER" Then
+            ' rule_column is a field counting entries from 1, so list position n goes to column n.
+            ' It is reset only at the end of this method.
+            rule_column += 1
+            For Each keyword In Split(x, ",")
+                column_id = rule_column
+                If keyword = "SERIAL_NUMBER" Then
                     To_write = route_number
-                ElseIf point = "ENTRY" Then
+                ElseIf keyword = "ENTRY" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "EXIT" Then
+                ElseIf keyword = "EXIT" Then
                     To_write = dic("R" & route_number & "exit")
-                ElseIf point = "SAME_POST_MAIN_NAME" Then
+                ElseIf keyword = "SAME_POST_MAIN_NAME" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "ROUTE_NAME" Then
+                ElseIf keyword = "ROUTE_NAME" Then
                     To_write = dic("R" & route_number & "name")
-                ElseIf point = "OV_NAME" Then
+                ElseIf keyword = "OV_NAME" Then
                     To_write = dic("R" & route_number & "ovname")
-                ElseIf point = "ROUTE_BUTTON" Then
+                ElseIf keyword = "ROUTE_BUTTON" Then
                     To_write = dic("R" & route_number & "rt_button")
 
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS" Then
                     ' Each entry is a point position name. It is looked up to its point, and the
                     ' point is listed only when the name is that point's normal position. Example:
                     ' with P1N/P1R and P2N/P2R in PT, "P1N,P2R" gives "P1" here and "P2" under
@@ -307,47 +307,47 @@ Public Class Final_TOC
                     ' points_ is a field, so it must be cleared after each keyword or the next
                     ' list would start with these points.
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS" Then
-                    For Each term1 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term1 <> "" And term1 <> "_" Then
-                            point_number = dic(term1 & "_pt")
-                            If dic(point_number & "_rev") = term1 Then
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
                                 points_ = points_ & "," & point_number
                             End If
                         End If
-                    Next term1
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
                     ' The _POSITION variants list the position names themselves rather than the
                     ' point numbers. Example: "P1N,P2R" gives "P1N".
-                    For Each term2 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term2 <> "" And term2 <> "_" Then
-                            point_number = dic(term2 & "_pt")
-                            If dic(point_number & "_nor") = term2 Then
-                                points_ = points_ & "," & term2
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_nor") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term2
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
-                    For Each term3 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term3 <> "" And term3 <> "_" Then
-                            point_number = dic(term3 & "_pt")
-                            If dic(point_number & "_rev") = term3 Then
-                                points_ = points_ & "," & term3
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term3
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
                     ' The combined keyword copies the E_CT text unchanged, with no lookup and no
                     ' filtering.
                     To_write = dic("R" & route_number & "in_rt_point")
 
-                ElseIf point = "OV_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -358,7 +358,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -369,7 +369,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -380,7 +380,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -391,10 +391,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_point")
 
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -405,7 +405,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -416,7 +416,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -427,7 +427,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -438,10 +438,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "in_rt_iso_point")
 
-                ElseIf point = "OV_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -452,7 +452,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -463,7 +463,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -474,7 +474,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -485,37 +485,37 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_iso_point")
 
-                ElseIf point = "BERTHING_TRACKS" Then
+                ElseIf keyword = "BERTHING_TRACKS" Then
                     ' Any entry containing "END" anywhere in its text is left out. Example:
                     ' "T5,T6,END2" gives "T5,T6".
-                    For Each lock_route In Split(dic("R" & route_number & "berthing_track"), ",")
-                        If InStr(lock_route, "END") = 0 Then
-                            tracks = tracks & "," & lock_route
+                    For Each berthing_track In Split(dic("R" & route_number & "berthing_track"), ",")
+                        If InStr(berthing_track, "END") = 0 Then
+                            tracks = tracks & "," & berthing_track
                         End If
-                    Next lock_route
+                    Next berthing_track
                     To_write = Mid(tracks, 2)
                     tracks = ""
-                ElseIf point = "BACKLOCK_TRACKS" Then
+                ElseIf keyword = "BACKLOCK_TRACKS" Then
                     To_write = dic("R" & route_number & "backlock_track")
-                ElseIf point = "OV_TRACKS" Then
+                ElseIf keyword = "OV_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_track")
-                ElseIf point = "IN_ROUTE_FOULING_TRACKS" Then
+                ElseIf keyword = "IN_ROUTE_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "in_rt_foul_track")
-                ElseIf point = "OV_FOULING_TRACKS" Then
+                ElseIf keyword = "OV_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_foul_track")
-                ElseIf point = "REPLACEMENT_TRACK" Then
+                ElseIf keyword = "REPLACEMENT_TRACK" Then
                     To_write = dic(dic("R" & route_number & "entry") & "_replacement_track")
-                ElseIf point = "APPROACH_TRACK" Then
+                ElseIf keyword = "APPROACH_TRACK" Then
 
-                ElseIf point = "LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "LAST_BACKLOCK_TRACK" Then
                     back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                     ' Takes the text after the last comma. Example: "T1,T2,T3" gives "T3", and a
                     ' single track gives itself.
                     To_write = back_locks(back_locks.GetUpperBound(0))
-                ElseIf point = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
                     Dim overlap_route As String
                     ' Reads RTE row route_number + 1, column F, which relies on RTE and E_CT rows
                     ' describing the same route in the same order. "_" there means no overlap, and
@@ -525,18 +525,18 @@ Public Class Final_TOC
                         back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                         To_write = back_locks(back_locks.GetUpperBound(0))
                     End If
-                ElseIf point = "IN_ROUTE_CH" Then
+                ElseIf keyword = "IN_ROUTE_CH" Then
                     To_write = dic("R" & route_number & "in_rt_ch")
-                ElseIf point = "OV_CH" Then
+                ElseIf keyword = "OV_CH" Then
                     To_write = dic("R" & route_number & "ov_ch")
-                ElseIf point = "ISOLATION_CH" Then
+                ElseIf keyword = "ISOLATION_CH" Then
                     To_write = dic("R" & route_number & "iso_ch")
-                ElseIf point = "IN_ROUTE_LC" Then
+                ElseIf keyword = "IN_ROUTE_LC" Then
                     To_write = dic("R" & route_number & "in_rt_lc")
-                ElseIf point = "OV_LC" Then
+                ElseIf keyword = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
-                ElseIf point = "IN_ROUTE_SIDING" Then
-                    first_a = ""
+                ElseIf keyword = "IN_ROUTE_SIDING" Then
+                    sidings = ""
                     ' Backlock and berthing tracks are searched together. Unlike BERTHING_TRACKS,
                     ' entries containing "END" are not dropped here, so each listed track must
                     ' exist in GEO column B, or the lookup throws.
@@ -545,52 +545,52 @@ Public Class Final_TOC
                             ' Only tracks with a siding in GEO column J contribute. Example:
                             ' tracks T1 (siding S1) and T2 ("_") give "S1".
                             If dic(element & "siding") <> "_" Then
-                                first_a = first_a & "," & dic(element & "siding")
+                                sidings = sidings & "," & dic(element & "siding")
                             End If
                         End If
                     Next element
                     ' When no siding is found, To_write stays at the "" set after the previous
                     ' keyword, and the cell is not touched.
-                    If (first_a <> "") Then
-                        first_a = Mid(first_a, 2)
-                        To_write = first_a
+                    If (sidings <> "") Then
+                        sidings = Mid(sidings, 2)
+                        To_write = sidings
                     End If
 
-                ElseIf point = "OV_SIDING" Then
-                    first_b = ""
+                ElseIf keyword = "OV_SIDING" Then
+                    ov_sidings = ""
                     ' Same rule as IN_ROUTE_SIDING, applied to the overlap tracks only.
-                    For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
-                        If elements <> "" And elements <> "_" Then
-                            If dic(elements & "siding") <> "_" Then
-                                first_b = first_b & "," & dic(elements & "siding")
+                    For Each element In Split(dic("R" & route_number & "ov_track"), ",")
+                        If element <> "" And element <> "_" Then
+                            If dic(element & "siding") <> "_" Then
+                                ov_sidings = ov_sidings & "," & dic(element & "siding")
                             End If
                         End If
-                    Next elements
-                    If (first_b <> "") Then
-                        first_b = Mid(first_b, 2)
-                        To_write = first_b
+                    Next element
+                    If (ov_sidings <> "") Then
+                        ov_sidings = Mid(ov_sidings, 2)
+                        To_write = ov_sidings
                     End If
-                ElseIf point = "APP_LOCKING" Then
+                ElseIf keyword = "APP_LOCKING" Then
 
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
 
-                ElseIf point = "ON_MOVEMENT" Then
+                ElseIf keyword = "ON_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_on_mov")
-                ElseIf point = "OPPOSITE_MOVEMENT" Then
+                ElseIf keyword = "OPPOSITE_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_opp_mov")
-                ElseIf point = "ON_SIDE_SET_OR_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_or")
-                ElseIf point = "ON_SIDE_SET_AND_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_and")
-                ElseIf point = "OPPOSITE_SET_OR_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_or")
-                ElseIf point = "OPPOSITE_SET_AND_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_and")
-                ElseIf point = "INDIRECT_LOCK" Then
+                ElseIf keyword = "INDIRECT_LOCK" Then
                     To_write = dic("R" & route_number & "indirect_lock")
-                ElseIf point = "OVERLAP" Then
+                ElseIf keyword = "OVERLAP" Then
                     To_write = dic("R" & route_number & "_overlap_locks")
 
                 End If
@@ -617,24 +617,24 @@ Public Class Final_TOC
 
                 ' Any of these keywords marks the cell as a locking cell, to be filtered once all
                 ' its keywords are written.
-                If point = "ON_MOVEMENT" Or point = "OPPOSITE_MOVEMENT" Or point = "ON_SIDE_SET_OR_CHECK" Or point = "ON_SIDE_SET_AND_CHECK" Or point = "OPPOSITE_SET_OR_CHECK" Or point = "OPPOSITE_SET_AND_CHECK" Or point = "INDIRECT_LOCK" Or point = "OVERLAP" Then
+                If keyword = "ON_MOVEMENT" Or keyword = "OPPOSITE_MOVEMENT" Or keyword = "ON_SIDE_SET_OR_CHECK" Or keyword = "ON_SIDE_SET_AND_CHECK" Or keyword = "OPPOSITE_SET_OR_CHECK" Or keyword = "OPPOSITE_SET_AND_CHECK" Or keyword = "INDIRECT_LOCK" Or keyword = "OVERLAP" Then
                     lock_route_column = column_id
                 End If
 
-            Next point
+            Next keyword
             lock_routes = ""
             ' For a locking cell, only whole comma-separated items that are known route or overlap
             ' names are kept. They are put in all_routes_with_ov order, that is RTE order.
             ' Example: with order R1,R2,R3, the text "R3,X,R1" becomes "R1,R3". When nothing
             ' matches, the cell keeps its text unchanged.
             If lock_route_column <> 0 Then
-                For Each lock_track In all_routes_with_ov
+                For Each route In all_routes_with_ov
                     ' column_id still equals this entry's column, the same value stored in
                     ' lock_route_column.
-                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & lock_track & ",") <> 0 Then
-                        lock_routes = lock_routes & "," & lock_track
+                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & route & ",") <> 0 Then
+                        lock_routes = lock_routes & "," & route
                     End If
-                Next lock_track
+                Next route
             End If
             If Not (lock_routes = "") Then
                 ' This rewrite has no apostrophe prefix, unlike the writes above.
@@ -646,7 +646,7 @@ Public Class Final_TOC
             lock_routes = ""
         Next x
         ' Resets the column counter so the next route starts again at column 1.
-        d = 0
+        rule_column = 0
     End Sub
     ''' <summary>
     ''' Same as main but driven by CO_Rule, for Calling-On routes. Every keyword rule, row formula
@@ -654,29 +654,30 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub co()
         Dim x As String
-        Dim point, term, term1, term2, term3, element As String
-        Dim lock_route, combined, lock_track, second_a, second_b As String
-        ' d counts entries from 1 to map list position n to column n, and is reset at the end.
+        Dim keyword, term, element As String
+        Dim berthing_track, combined, route, sidings, ov_sidings As String
+        ' rule_column counts entries from 1 to map list position n to column n, and is reset at
+        ' the end.
         For Each x In CO_Rule
-            d += 1
-            For Each point In Split(x, ",")
-                column_id = d
-                If point = "SERIAL_NUMBER" Then
+            rule_column += 1
+            For Each keyword In Split(x, ",")
+                column_id = rule_column
+                If keyword = "SERIAL_NUMBER" Then
                     To_write = route_number
-                ElseIf point = "ENTRY" Then
+                ElseIf keyword = "ENTRY" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "EXIT" Then
+                ElseIf keyword = "EXIT" Then
                     To_write = dic("R" & route_number & "exit")
-                ElseIf point = "SAME_POST_MAIN_NAME" Then
+                ElseIf keyword = "SAME_POST_MAIN_NAME" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "ROUTE_NAME" Then
+                ElseIf keyword = "ROUTE_NAME" Then
                     To_write = dic("R" & route_number & "name")
-                ElseIf point = "OV_NAME" Then
+                ElseIf keyword = "OV_NAME" Then
                     To_write = dic("R" & route_number & "ovname")
-                ElseIf point = "ROUTE_BUTTON" Then
+                ElseIf keyword = "ROUTE_BUTTON" Then
                     To_write = dic("R" & route_number & "rt_button")
 
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -687,43 +688,43 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS" Then
-                    For Each term1 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term1 <> "" And term1 <> "_" Then
-                            point_number = dic(term1 & "_pt")
-                            If dic(point_number & "_rev") = term1 Then
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
                                 points_ = points_ & "," & point_number
                             End If
                         End If
-                    Next term1
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
-                    For Each term2 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term2 <> "" And term2 <> "_" Then
-                            point_number = dic(term2 & "_pt")
-                            If dic(point_number & "_nor") = term2 Then
-                                points_ = points_ & "," & term2
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_nor") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term2
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
-                    For Each term3 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term3 <> "" And term3 <> "_" Then
-                            point_number = dic(term3 & "_pt")
-                            If dic(point_number & "_rev") = term3 Then
-                                points_ = points_ & "," & term3
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term3
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "in_rt_point")
 
-                ElseIf point = "OV_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -734,7 +735,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -745,7 +746,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -756,7 +757,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -767,10 +768,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_point")
 
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -781,7 +782,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -792,7 +793,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -803,7 +804,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -814,10 +815,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "in_rt_iso_point")
 
-                ElseIf point = "OV_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -828,7 +829,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -839,7 +840,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -850,7 +851,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -861,34 +862,34 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_iso_point")
 
-                ElseIf point = "BERTHING_TRACKS" Then
+                ElseIf keyword = "BERTHING_TRACKS" Then
                     ' Entries containing "END" anywhere are left out, as in main.
-                    For Each lock_route In Split(dic("R" & route_number & "berthing_track"), ",")
-                        If InStr(lock_route, "END") = 0 Then
-                            tracks = tracks & "," & lock_route
+                    For Each berthing_track In Split(dic("R" & route_number & "berthing_track"), ",")
+                        If InStr(berthing_track, "END") = 0 Then
+                            tracks = tracks & "," & berthing_track
                         End If
-                    Next lock_route
+                    Next berthing_track
                     To_write = Mid(tracks, 2)
                     tracks = ""
-                ElseIf point = "BACKLOCK_TRACKS" Then
+                ElseIf keyword = "BACKLOCK_TRACKS" Then
                     To_write = dic("R" & route_number & "backlock_track")
-                ElseIf point = "OV_TRACKS" Then
+                ElseIf keyword = "OV_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_track")
-                ElseIf point = "IN_ROUTE_FOULING_TRACKS" Then
+                ElseIf keyword = "IN_ROUTE_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "in_rt_foul_track")
-                ElseIf point = "OV_FOULING_TRACKS" Then
+                ElseIf keyword = "OV_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_foul_track")
-                ElseIf point = "REPLACEMENT_TRACK" Then
+                ElseIf keyword = "REPLACEMENT_TRACK" Then
                     To_write = dic(dic("R" & route_number & "entry") & "_replacement_track")
-                ElseIf point = "APPROACH_TRACK" Then
+                ElseIf keyword = "APPROACH_TRACK" Then
 
-                ElseIf point = "LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "LAST_BACKLOCK_TRACK" Then
                     back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                     To_write = back_locks(back_locks.GetUpperBound(0))
-                ElseIf point = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
                     Dim overlap_route As String
                     ' Relies on RTE row route_number + 1 being this route. "_" in column F means
                     ' no overlap.
@@ -897,65 +898,65 @@ Public Class Final_TOC
                         back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                         To_write = back_locks(back_locks.GetUpperBound(0))
                     End If
-                ElseIf point = "IN_ROUTE_CH" Then
+                ElseIf keyword = "IN_ROUTE_CH" Then
                     To_write = dic("R" & route_number & "in_rt_ch")
-                ElseIf point = "OV_CH" Then
+                ElseIf keyword = "OV_CH" Then
                     To_write = dic("R" & route_number & "ov_ch")
-                ElseIf point = "ISOLATION_CH" Then
+                ElseIf keyword = "ISOLATION_CH" Then
                     To_write = dic("R" & route_number & "iso_ch")
-                ElseIf point = "IN_ROUTE_LC" Then
+                ElseIf keyword = "IN_ROUTE_LC" Then
                     To_write = dic("R" & route_number & "in_rt_lc")
-                ElseIf point = "OV_LC" Then
+                ElseIf keyword = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
-                ElseIf point = "IN_ROUTE_SIDING" Then
-                    second_a = ""
+                ElseIf keyword = "IN_ROUTE_SIDING" Then
+                    sidings = ""
                     ' "END" entries are not dropped here, so each track must exist in GEO.
                     For Each element In Split(dic("R" & route_number & "backlock_track") & "," & dic("R" & route_number & "berthing_track"), ",")
                         If element <> "" And element <> "_" Then
                             If dic(element & "siding") <> "_" Then
-                                second_a = second_a & "," & dic(element & "siding")
+                                sidings = sidings & "," & dic(element & "siding")
                             End If
                         End If
                     Next element
-                    If (second_a <> "") Then
-                        second_a = Mid(second_a, 2)
-                        To_write = second_a
+                    If (sidings <> "") Then
+                        sidings = Mid(sidings, 2)
+                        To_write = sidings
                     End If
 
-                ElseIf point = "OV_SIDING" Then
-                    second_b = ""
-                    For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
-                        If elements <> "" And elements <> "_" Then
-                            If dic(elements & "siding") <> "_" Then
-                                second_b = second_b & "," & dic(elements & "siding")
+                ElseIf keyword = "OV_SIDING" Then
+                    ov_sidings = ""
+                    For Each element In Split(dic("R" & route_number & "ov_track"), ",")
+                        If element <> "" And element <> "_" Then
+                            If dic(element & "siding") <> "_" Then
+                                ov_sidings = ov_sidings & "," & dic(element & "siding")
                             End If
                         End If
-                    Next elements
-                    If (second_b <> "") Then
-                        second_b = Mid(second_b, 2)
-                        To_write = second_b
+                    Next element
+                    If (ov_sidings <> "") Then
+                        ov_sidings = Mid(ov_sidings, 2)
+                        To_write = ov_sidings
                     End If
-                ElseIf point = "APP_LOCKING" Then
+                ElseIf keyword = "APP_LOCKING" Then
 
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
 
-                ElseIf point = "ON_MOVEMENT" Then
+                ElseIf keyword = "ON_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_on_mov")
-                ElseIf point = "OPPOSITE_MOVEMENT" Then
+                ElseIf keyword = "OPPOSITE_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_opp_mov")
-                ElseIf point = "ON_SIDE_SET_OR_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_or")
-                ElseIf point = "ON_SIDE_SET_AND_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_and")
-                ElseIf point = "OPPOSITE_SET_OR_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_or")
-                ElseIf point = "OPPOSITE_SET_AND_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_and")
-                ElseIf point = "INDIRECT_LOCK" Then
+                ElseIf keyword = "INDIRECT_LOCK" Then
                     To_write = dic("R" & route_number & "indirect_lock")
-                ElseIf point = "OVERLAP" Then
+                ElseIf keyword = "OVERLAP" Then
                     To_write = dic("R" & route_number & "_overlap_locks")
 
                 End If
@@ -971,19 +972,19 @@ Public Class Final_TOC
                 To_write = ""
 
 
-                If point = "ON_MOVEMENT" Or point = "OPPOSITE_MOVEMENT" Or point = "ON_SIDE_SET_OR_CHECK" Or point = "ON_SIDE_SET_AND_CHECK" Or point = "OPPOSITE_SET_OR_CHECK" Or point = "OPPOSITE_SET_AND_CHECK" Or point = "INDIRECT_LOCK" Or point = "OVERLAP" Then
+                If keyword = "ON_MOVEMENT" Or keyword = "OPPOSITE_MOVEMENT" Or keyword = "ON_SIDE_SET_OR_CHECK" Or keyword = "ON_SIDE_SET_AND_CHECK" Or keyword = "OPPOSITE_SET_OR_CHECK" Or keyword = "OPPOSITE_SET_AND_CHECK" Or keyword = "INDIRECT_LOCK" Or keyword = "OVERLAP" Then
                     lock_route_column = column_id
                 End If
 
-            Next point
+            Next keyword
             lock_routes = ""
             ' Keeps only known route or overlap names, in RTE order, as in main.
             If lock_route_column <> 0 Then
-                For Each lock_track In all_routes_with_ov
-                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & lock_track & ",") <> 0 Then
-                        lock_routes = lock_routes & "," & lock_track
+                For Each route In all_routes_with_ov
+                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & route & ",") <> 0 Then
+                        lock_routes = lock_routes & "," & route
                     End If
-                Next lock_track
+                Next route
             End If
             If Not (lock_routes = "") Then
                 TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value = Mid(lock_routes, 2)
@@ -992,7 +993,7 @@ Public Class Final_TOC
             lock_routes = ""
         Next x
         ' Resets the column counter for the next route.
-        d = 0
+        rule_column = 0
     End Sub
     ''' <summary>
     ''' Same as main but driven by SH_Rule, for shunt routes. Every keyword rule, row formula and
@@ -1000,29 +1001,30 @@ Public Class Final_TOC
     ''' </summary>
     Public Sub shunt()
         Dim x As String
-        Dim point, term, term1, term2, term3, element As String
-        Dim lock_route, combined, lock_track, third_a, third_b As String
-        ' d counts entries from 1 to map list position n to column n, and is reset at the end.
+        Dim keyword, term, element As String
+        Dim berthing_track, combined, route, sidings, ov_sidings As String
+        ' rule_column counts entries from 1 to map list position n to column n, and is reset at
+        ' the end.
         For Each x In SH_Rule
-            d += 1
-            For Each point In Split(x, ",")
-                column_id = d
-                If point = "SERIAL_NUMBER" Then
+            rule_column += 1
+            For Each keyword In Split(x, ",")
+                column_id = rule_column
+                If keyword = "SERIAL_NUMBER" Then
                     To_write = route_number
-                ElseIf point = "ENTRY" Then
+                ElseIf keyword = "ENTRY" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "EXIT" Then
+                ElseIf keyword = "EXIT" Then
                     To_write = dic("R" & route_number & "exit")
-                ElseIf point = "SAME_POST_MAIN_NAME" Then
+                ElseIf keyword = "SAME_POST_MAIN_NAME" Then
                     To_write = dic("R" & route_number & "entry")
-                ElseIf point = "ROUTE_NAME" Then
+                ElseIf keyword = "ROUTE_NAME" Then
                     To_write = dic("R" & route_number & "name")
-                ElseIf point = "OV_NAME" Then
+                ElseIf keyword = "OV_NAME" Then
                     To_write = dic("R" & route_number & "ovname")
-                ElseIf point = "ROUTE_BUTTON" Then
+                ElseIf keyword = "ROUTE_BUTTON" Then
                     To_write = dic("R" & route_number & "rt_button")
 
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1033,43 +1035,43 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS" Then
-                    For Each term1 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term1 <> "" And term1 <> "_" Then
-                            point_number = dic(term1 & "_pt")
-                            If dic(point_number & "_rev") = term1 Then
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
                                 points_ = points_ & "," & point_number
                             End If
                         End If
-                    Next term1
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
-                    For Each term2 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term2 <> "" And term2 <> "_" Then
-                            point_number = dic(term2 & "_pt")
-                            If dic(point_number & "_nor") = term2 Then
-                                points_ = points_ & "," & term2
+                ElseIf keyword = "IN_ROUTE_NORMAL_POINTS_POSITION" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_nor") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term2
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
-                    For Each term3 In Split(dic("R" & route_number & "in_rt_point"), ",")
-                        If term3 <> "" And term3 <> "_" Then
-                            point_number = dic(term3 & "_pt")
-                            If dic(point_number & "_rev") = term3 Then
-                                points_ = points_ & "," & term3
+                ElseIf keyword = "IN_ROUTE_REVERSE_POINTS_POSITION" Then
+                    For Each term In Split(dic("R" & route_number & "in_rt_point"), ",")
+                        If term <> "" And term <> "_" Then
+                            point_number = dic(term & "_pt")
+                            If dic(point_number & "_rev") = term Then
+                                points_ = points_ & "," & term
                             End If
                         End If
-                    Next term3
+                    Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "in_rt_point")
 
-                ElseIf point = "OV_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1080,7 +1082,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1091,7 +1093,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1102,7 +1104,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1113,10 +1115,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_point")
 
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1127,7 +1129,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1138,7 +1140,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1149,7 +1151,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "IN_ROUTE_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "in_rt_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1160,10 +1162,10 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "IN_ROUTE_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "in_rt_iso_point")
 
-                ElseIf point = "OV_ISO_NORMAL_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1174,7 +1176,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1185,7 +1187,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_NORMAL_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1196,7 +1198,7 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_REVERSE_POINTS_POSITION" Then
+                ElseIf keyword = "OV_ISO_REVERSE_POINTS_POSITION" Then
                     For Each term In Split(dic("R" & route_number & "ov_iso_point"), ",")
                         If term <> "" And term <> "_" Then
                             point_number = dic(term & "_pt")
@@ -1207,34 +1209,34 @@ Public Class Final_TOC
                     Next term
                     To_write = Mid(points_, 2)
                     points_ = ""
-                ElseIf point = "OV_ISO_NORMAL_REVERSE_POINTS" Then
+                ElseIf keyword = "OV_ISO_NORMAL_REVERSE_POINTS" Then
                     To_write = dic("R" & route_number & "ov_iso_point")
 
-                ElseIf point = "BERTHING_TRACKS" Then
+                ElseIf keyword = "BERTHING_TRACKS" Then
                     ' Entries containing "END" anywhere are left out, as in main.
-                    For Each lock_route In Split(dic("R" & route_number & "berthing_track"), ",")
-                        If InStr(lock_route, "END") = 0 Then
-                            tracks = tracks & "," & lock_route
+                    For Each berthing_track In Split(dic("R" & route_number & "berthing_track"), ",")
+                        If InStr(berthing_track, "END") = 0 Then
+                            tracks = tracks & "," & berthing_track
                         End If
-                    Next lock_route
+                    Next berthing_track
                     To_write = Mid(tracks, 2)
                     tracks = ""
-                ElseIf point = "BACKLOCK_TRACKS" Then
+                ElseIf keyword = "BACKLOCK_TRACKS" Then
                     To_write = dic("R" & route_number & "backlock_track")
-                ElseIf point = "OV_TRACKS" Then
+                ElseIf keyword = "OV_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_track")
-                ElseIf point = "IN_ROUTE_FOULING_TRACKS" Then
+                ElseIf keyword = "IN_ROUTE_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "in_rt_foul_track")
-                ElseIf point = "OV_FOULING_TRACKS" Then
+                ElseIf keyword = "OV_FOULING_TRACKS" Then
                     To_write = dic("R" & route_number & "ov_foul_track")
-                ElseIf point = "REPLACEMENT_TRACK" Then
+                ElseIf keyword = "REPLACEMENT_TRACK" Then
                     To_write = dic(dic("R" & route_number & "entry") & "_replacement_track")
-                ElseIf point = "APPROACH_TRACK" Then
+                ElseIf keyword = "APPROACH_TRACK" Then
 
-                ElseIf point = "LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "LAST_BACKLOCK_TRACK" Then
                     back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                     To_write = back_locks(back_locks.GetUpperBound(0))
-                ElseIf point = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
+                ElseIf keyword = "IF_OVERLAP_LAST_BACKLOCK_TRACK" Then
                     Dim overlap_route As String
                     ' Relies on RTE row route_number + 1 being this route. "_" in column F means
                     ' no overlap.
@@ -1243,65 +1245,65 @@ Public Class Final_TOC
                         back_locks = Split(dic("R" & route_number & "backlock_track"), ",")
                         To_write = back_locks(back_locks.GetUpperBound(0))
                     End If
-                ElseIf point = "IN_ROUTE_CH" Then
+                ElseIf keyword = "IN_ROUTE_CH" Then
                     To_write = dic("R" & route_number & "in_rt_ch")
-                ElseIf point = "OV_CH" Then
+                ElseIf keyword = "OV_CH" Then
                     To_write = dic("R" & route_number & "ov_ch")
-                ElseIf point = "ISOLATION_CH" Then
+                ElseIf keyword = "ISOLATION_CH" Then
                     To_write = dic("R" & route_number & "iso_ch")
-                ElseIf point = "IN_ROUTE_LC" Then
+                ElseIf keyword = "IN_ROUTE_LC" Then
                     To_write = dic("R" & route_number & "in_rt_lc")
-                ElseIf point = "OV_LC" Then
+                ElseIf keyword = "OV_LC" Then
                     To_write = dic("R" & route_number & "ov_lc")
-                ElseIf point = "IN_ROUTE_SIDING" Then
-                    third_a = ""
+                ElseIf keyword = "IN_ROUTE_SIDING" Then
+                    sidings = ""
                     ' "END" entries are not dropped here, so each track must exist in GEO.
                     For Each element In Split(dic("R" & route_number & "backlock_track") & "," & dic("R" & route_number & "berthing_track"), ",")
                         If element <> "" And element <> "_" Then
                             If dic(element & "siding") <> "_" Then
-                                third_a = third_a & "," & dic(element & "siding")
+                                sidings = sidings & "," & dic(element & "siding")
                             End If
                         End If
                     Next element
-                    If (third_a <> "") Then
-                        third_a = Mid(third_a, 2)
-                        To_write = third_a
+                    If (sidings <> "") Then
+                        sidings = Mid(sidings, 2)
+                        To_write = sidings
                     End If
 
-                ElseIf point = "OV_SIDING" Then
-                    third_b = ""
-                    For Each elements In Split(dic("R" & route_number & "ov_track"), ",")
-                        If elements <> "" And elements <> "_" Then
-                            If dic(elements & "siding") <> "_" Then
-                                third_b = third_b & "," & dic(elements & "siding")
+                ElseIf keyword = "OV_SIDING" Then
+                    ov_sidings = ""
+                    For Each element In Split(dic("R" & route_number & "ov_track"), ",")
+                        If element <> "" And element <> "_" Then
+                            If dic(element & "siding") <> "_" Then
+                                ov_sidings = ov_sidings & "," & dic(element & "siding")
                             End If
                         End If
-                    Next elements
-                    If (third_b <> "") Then
-                        third_b = Mid(third_b, 2)
-                        To_write = third_b
+                    Next element
+                    If (ov_sidings <> "") Then
+                        ov_sidings = Mid(ov_sidings, 2)
+                        To_write = ov_sidings
                     End If
-                ElseIf point = "APP_LOCKING" Then
+                ElseIf keyword = "APP_LOCKING" Then
 
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
-                ElseIf point = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_HHG" Then
+                ElseIf keyword = "AHEAD_SIGNAL_ASPECT_FOR_DG" Then
 
-                ElseIf point = "ON_MOVEMENT" Then
+                ElseIf keyword = "ON_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_on_mov")
-                ElseIf point = "OPPOSITE_MOVEMENT" Then
+                ElseIf keyword = "OPPOSITE_MOVEMENT" Then
                     To_write = dic("R" & route_number & "on_rd_opp_mov")
-                ElseIf point = "ON_SIDE_SET_OR_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_or")
-                ElseIf point = "ON_SIDE_SET_AND_CHECK" Then
+                ElseIf keyword = "ON_SIDE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "on_mov_set_and")
-                ElseIf point = "OPPOSITE_SET_OR_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_OR_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_or")
-                ElseIf point = "OPPOSITE_SET_AND_CHECK" Then
+                ElseIf keyword = "OPPOSITE_SET_AND_CHECK" Then
                     To_write = dic("R" & route_number & "opp_mov_set_and")
-                ElseIf point = "INDIRECT_LOCK" Then
+                ElseIf keyword = "INDIRECT_LOCK" Then
                     To_write = dic("R" & route_number & "indirect_lock")
-                ElseIf point = "OVERLAP" Then
+                ElseIf keyword = "OVERLAP" Then
                     To_write = dic("R" & route_number & "_overlap_locks")
 
                 End If
@@ -1317,19 +1319,19 @@ Public Class Final_TOC
                 To_write = ""
 
 
-                If point = "ON_MOVEMENT" Or point = "OPPOSITE_MOVEMENT" Or point = "ON_SIDE_SET_OR_CHECK" Or point = "ON_SIDE_SET_AND_CHECK" Or point = "OPPOSITE_SET_OR_CHECK" Or point = "OPPOSITE_SET_AND_CHECK" Or point = "INDIRECT_LOCK" Or point = "OVERLAP" Then
+                If keyword = "ON_MOVEMENT" Or keyword = "OPPOSITE_MOVEMENT" Or keyword = "ON_SIDE_SET_OR_CHECK" Or keyword = "ON_SIDE_SET_AND_CHECK" Or keyword = "OPPOSITE_SET_OR_CHECK" Or keyword = "OPPOSITE_SET_AND_CHECK" Or keyword = "INDIRECT_LOCK" Or keyword = "OVERLAP" Then
                     lock_route_column = column_id
                 End If
 
-            Next point
+            Next keyword
             lock_routes = ""
             ' Keeps only known route or overlap names, in RTE order, as in main.
             If lock_route_column <> 0 Then
-                For Each lock_track In all_routes_with_ov
-                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & lock_track & ",") <> 0 Then
-                        lock_routes = lock_routes & "," & lock_track
+                For Each route In all_routes_with_ov
+                    If InStr("," & TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value & ",", "," & route & ",") <> 0 Then
+                        lock_routes = lock_routes & "," & route
                     End If
-                Next lock_track
+                Next route
             End If
             If Not (lock_routes = "") Then
                 TOC.Cells(rng.Row + rng.Rows.Count - 1 + route_number, column_id).value = Mid(lock_routes, 2)
@@ -1338,7 +1340,7 @@ Public Class Final_TOC
             lock_routes = ""
         Next x
         ' Resets the column counter for the next route.
-        d = 0
+        rule_column = 0
     End Sub
     ''' <summary>
     ''' Saves only the output workbook, closes both without further prompts, and quits Excel. It
