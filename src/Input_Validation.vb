@@ -33,7 +33,7 @@ Public Class Input_Validation
         datestop = DateTime.Now
         path = Main_form.TextBox1.Text
         workbook = APP.Workbooks.Open(path)
-        Dim count As Boolean
+        Dim missing_sheet As Boolean
         Try
             STN = workbook.Worksheets("STN")
             RTE = workbook.Worksheets("RTE")
@@ -44,11 +44,12 @@ Public Class Input_Validation
             LOCKING_DEF = workbook.Worksheets("LOCKING_DEF")
             TOC_RULE_BOOK = workbook.Worksheets("TOC_RULE_BOOK")
         Catch ex As Exception
-            count = True
+            missing_sheet = True
         End Try
         x = 2
-        ' count becomes True when one of the eight sheets is missing or any sheet name falls
-        ' outside the eight listed here. The workbook is then closed without running any check.
+        ' missing_sheet becomes True when one of the eight sheets is missing or any sheet name
+        ' falls outside the eight listed here. The workbook is then closed without running any
+        ' check.
         For Each ws In workbook.Sheets
             If ws.Name = "STN" Then
             ElseIf ws.Name = "RTE" Then
@@ -59,10 +60,10 @@ Public Class Input_Validation
             ElseIf ws.Name = "TOC_RULE_BOOK" Then
             ElseIf ws.Name = "ERRORS" Then
             Else
-                count = True
+                missing_sheet = True
             End If
         Next
-        If count = True Then
+        If missing_sheet = True Then
             MessageBox.Show("Required Sheets are Not Available in the Input File", "Missing", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             close_excel()
             Exit Sub
@@ -94,9 +95,9 @@ Public Class Input_Validation
         Else
             MessageBox.Show("Input File is Validated!!", "Done", MessageBoxButtons.OK)
         End If
-        ' count is always False here, since the True case has already exited. The lists are
-        ' cleared so that a later run on the same instance starts empty.
-        If count = False Then
+        ' missing_sheet is always False here, since the True case has already exited. The lists
+        ' are cleared so that a later run on the same instance starts empty.
+        If missing_sheet = False Then
             close_excel()
             all_points.Clear()
             all_signal.Clear()
@@ -237,8 +238,8 @@ Public Class Input_Validation
                 ' Split of a blank cell gives one empty item. A blank cell and an empty item, as
                 ' in "T1,,T2", are therefore both reported as Empty Cell.
                 Dim name = Split(RTE.Cells(i, k1).value, ",")
-                For Each route In name
-                    Track_name = route
+                For Each trk In name
+                    Track_name = trk
                     If Track_name = "" Then
                         Error_Present = True
                         Errors.Cells(x, 1).value = "RTE"
@@ -258,16 +259,16 @@ Public Class Input_Validation
                 Next
             Next
         Next
-        Dim Overlap As String
+        Dim Route_name As String
         For i = 2 To RTE_LastRow
-            Overlap = RTE.Cells(i, 7).value
-            If Overlap = "" Then
+            Route_name = RTE.Cells(i, 7).value
+            If Route_name = "" Then
                 Error_Present = True
                 Errors.Cells(x, 1).value = "RTE"
                 Errors.Cells(x, 2).value = "G" & i
                 Errors.Cells(x, 3).value = "Empty Cell"
                 x += 1
-            ElseIf Overlap = "_" Then
+            ElseIf Route_name = "_" Then
                 Error_Present = True
                 Errors.Cells(x, 1).value = "RTE"
                 Errors.Cells(x, 2).value = "G" & i
@@ -275,11 +276,11 @@ Public Class Input_Validation
                 x += 1
             Else
                 ' Route names in column G must be unique and are collected in all_route.
-                If all_route.Contains(Overlap) = True Then
+                If all_route.Contains(Route_name) = True Then
                     Error_Present = True
                     Errors.Cells(x, 1).value = "RTE"
                     Errors.Cells(x, 2).value = "G" & i
-                    Errors.Cells(x, 3).value = "Route Name '" & Overlap & "' is Repeated"
+                    Errors.Cells(x, 3).value = "Route Name '" & Route_name & "' is Repeated"
                     x += 1
                 Else
                     all_route.Add(RTE.Cells(i, 7).value)
@@ -454,10 +455,10 @@ Public Class Input_Validation
                                 End If
                             End If
                         End If
-                        Dim Track1 = Split(point_, ",")
+                        Dim positions = Split(point_, ",")
                         ' An item without WHEN names no positions to check.
-                        If InStr(temp(0), "WHEN") = 0 Then Track1 = {}
-                        For Each point In Track1
+                        If InStr(temp(0), "WHEN") = 0 Then positions = {}
+                        For Each point In positions
                             If dic.ContainsKey(point) = False Then
                                 Error_Present = True
                                 Errors.Cells(x, 1).value = "GEO"
