@@ -82,7 +82,7 @@ Public Class Isolation_point_form
     ''' Rebuilds every list from the selected route's row, at sheet row SelectedIndex + 4.
     ''' </summary>
     Private Sub ListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ListBox1.SelectedIndexChanged
-        Dim routemarker As String, routes() As String
+        Dim route_positions As String, positions() As String
 
         x = ListBox1.SelectedIndex
         ListBox3.Items.Clear()
@@ -99,10 +99,10 @@ Public Class Isolation_point_form
         For i = 2 To PT_LastRow
             ' The leading and trailing commas keep empty or single-entry cells splittable. Every
             ' entry other than "" and "_" must be a dic key, or Item throws.
-            routemarker = "," & E_CT.Cells(x + 4, 6).value & "," & E_CT.Cells(x + 4, 7).value & "," & E_CT.Cells(x + 4, 8).value & ","
+            route_positions = "," & E_CT.Cells(x + 4, 6).value & "," & E_CT.Cells(x + 4, 7).value & "," & E_CT.Cells(x + 4, 8).value & ","
 
-            routes = Split(routemarker, ",")
-            For Each a In routes
+            positions = Split(route_positions, ",")
+            For Each a In positions
                 ' "_" marks a list cell with no entries.
                 If (a <> "") And (a <> "_") Then
                     points_ = points_ & "," & dic.Item(a)
@@ -132,15 +132,15 @@ Public Class Isolation_point_form
             ListBox2.Items.Add(w)
         Next w
 
-        Dim points, track As String
+        Dim route_tracks, track As String
         ' Columns 10 to 12 hold tracks already on the route. The comma wrapping makes the test
         ' match a whole name, so "T1" does not hide because of ",T12,T3,".
-        points = "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 10).value & "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 11).value & "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 12).value & ","
+        route_tracks = "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 10).value & "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 11).value & "," & E_CT.Cells(ListBox1.SelectedIndex + 4, 12).value & ","
 
         ListBox8.Items.Clear()
         For Each track In all_tracks
             ' Tracks already on the route are not offered as fouling tracks.
-            If InStr(points, "," & track & ",") = 0 Then
+            If InStr(route_tracks, "," & track & ",") = 0 Then
                 ListBox8.Items.Add(track)
             End If
         Next
@@ -184,7 +184,7 @@ Public Class Isolation_point_form
     End Sub
 
 
-    Private Sub MyForm_Closing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub Isolation_point_form_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
         ' Any answer but Yes keeps the form open and Excel running.
         If MessageBox.Show(" DO YOU WANT TO QUIT?", "ARE YOU SURE?", MessageBoxButtons.YesNo, MessageBoxIcon.Warning) <> System.Windows.Forms.DialogResult.Yes Then
@@ -219,7 +219,7 @@ Public Class Isolation_point_form
         Next
     End Sub
 
-    Private Sub Form2_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub Isolation_point_form_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Button1.Enabled = False
         Button2.Enabled = False
         Button3.Enabled = False

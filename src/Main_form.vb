@@ -6,7 +6,7 @@ Partial Public Class Main_form
         Dim temparr, temparr_L As Array
         Dim str As String
         Dim backlock_tracks As String = ""
-        Dim adja1 As String = ""
+        Dim visited_tracks As String = ""
         ' Row 1 of the route sheet is its heading, so spreadsheet row i is route "R" & i - 1.
         For i = 2 To RTE_LastRow
             route_number = i
@@ -38,7 +38,7 @@ j1:
                         ' The test is wrapped in commas so that only whole names match. For
                         ' example, T1 is not excluded by a visited T10, because ",T10," does not
                         ' contain ",T1,".
-                        If InStr(adja1 & ",", "," & temparr(0) & ",") = 0 Then
+                        If InStr(visited_tracks & ",", "," & temparr(0) & ",") = 0 Then
                             Current_track = Current_track & "," & stri
                         End If
                     Next
@@ -73,7 +73,7 @@ j1:
                     End If
 
                     tracks = tracks & "," & pnttrack
-                    adja1 = adja1 & "," & pnttrack
+                    visited_tracks = visited_tracks & "," & pnttrack
                     ' A "_Direction_Change" value other than "_" lists LTR/RTL flips. The walk
                     ' keeps following the same physical route but reads the opposite neighbour
                     ' column afterwards.
@@ -90,7 +90,7 @@ j1:
 
                 Else
                     tracks = tracks & "," & Current_track
-                    adja1 = adja1 & "," & Current_track
+                    visited_tracks = visited_tracks & "," & Current_track
                     If (dic(Current_track & "_Direction_Change") <> "_") Then
                         For Each string_ln In Split(dic(Current_track & "_Direction_Change"), ",")
                             If Dir = "_L_track" And string_ln = "LTR" Then
@@ -109,7 +109,7 @@ j1:
                         Current_track = ""
                         For Each stri In Split(temp_track, ",")
                             temparr = Split(stri, "WHEN")
-                            If InStr(adja1 & ",", "," & temparr(0) & ",") = 0 Then
+                            If InStr(visited_tracks & ",", "," & temparr(0) & ",") = 0 Then
                                 Current_track = Current_track & "," & stri
                             End If
                         Next
@@ -139,7 +139,7 @@ j1:
             End While
             ' The visited list is cleared after every walk. A resumed branch therefore only avoids
             ' tracks it visits itself.
-            adja1 = ""
+            visited_tracks = ""
             ' A finished walk that began from a stacked branch is found here by its full branch
             ' text. Its stack entry and snapshots are removed so the same alternative is not
             ' walked again.
@@ -310,7 +310,7 @@ j1:
                 dic3.Clear()
                 x = 0
                 Y = 0
-                adja1 = ""
+                visited_tracks = ""
                 ' Stores how many options this route (key "R<n>") or overlap (key "R<n>ov") has.
                 ' The later loops run from 1 to this count. If no path reached the exit, the count
                 ' stays 1 but no tracks key exists, and the second loop reports a wrong entry.

@@ -11,7 +11,7 @@ Public Class Simulation
     ''' Lays out two rows of seven 16x16 symbols at y = 100 with one blank slot between them. The
     ''' first row runs from x 100 to 196, and the second from 228 to 324.
     ''' </summary>
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         wid = 100
         For i = 0 To 6
             pic = New PictureBox()  'Creating picture
@@ -31,7 +31,7 @@ Public Class Simulation
 
     End Sub
 
-    Private Sub Button2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim idx As Integer
         wid = 100
         For i = 0 To 6
