@@ -17,7 +17,7 @@ Public Class Input_Validation
     Dim all_route_buttons As New List(Of String)
     Dim all_route As New List(Of String)
     Dim signal_types As New List(Of String)
-    Dim datestart, datestop As DateTime
+    Dim datestart, dateend As DateTime
     Dim Error_Present As Boolean
     Dim temp, temp1, temp2 As Array
     Dim dic As New Dictionary(Of String, String)
@@ -30,7 +30,7 @@ Public Class Input_Validation
         End If
         datestart = DateTime.Now
         APP = New Excel.Application
-        datestop = DateTime.Now
+        dateend = DateTime.Now
         path = Main_form.TextBox1.Text
         workbook = APP.Workbooks.Open(path)
         Dim missing_sheet As Boolean
@@ -858,10 +858,10 @@ Public Class Input_Validation
         Process = System.Diagnostics.Process.GetProcessesByName("EXCEL")
         Dim p As Process
         For Each p In Process
-            ' Kills the first Excel process whose start time lies between datestart and datestop,
+            ' Kills the first Excel process whose start time lies between datestart and dateend,
             ' taken around the creation of APP, as the instance this run created, because Quit
             ' alone can leave it running while COM references are still held.
-            If System.DateTime.Compare(p.StartTime, datestart) >= 0 And System.DateTime.Compare(p.StartTime, datestop) <= 0 Then
+            If System.DateTime.Compare(p.StartTime, datestart) >= 0 And System.DateTime.Compare(p.StartTime, dateend) <= 0 Then
                 p.Kill()
                 Exit For
             End If

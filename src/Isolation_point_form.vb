@@ -21,7 +21,7 @@ Public Class Isolation_point_form
     Private E_CT, PT, GEO As Microsoft.Office.Interop.Excel.Worksheet
     Private E_CT_LastRow, PT_LastRow, GEO_LastRow As Integer
     Private APP As Microsoft.Office.Interop.Excel.Application
-    Private datestart, dateclose As Date
+    Private datestart, dateend As Date
     Private points_, temp As String
     Dim all_tracks As New List(Of String)
     ''' <summary>
@@ -42,7 +42,7 @@ Public Class Isolation_point_form
         ' close_excel uses these times to pick out the Excel process started here.
         datestart = Date.Now()
         APP = New Microsoft.Office.Interop.Excel.Application
-        dateclose = Date.Now()
+        dateend = Date.Now()
         APP.DisplayAlerts = False
         workbook = APP.Workbooks.Open(Main_form.TextBox1.Text)
         workbook1 = APP.Workbooks.Open(Main_form.TextBox4.Text)
@@ -212,7 +212,7 @@ Public Class Isolation_point_form
 
         Dim p() As Process = Process.GetProcessesByName("EXCEL")
         For Each ps As Process In p
-            If ps.StartTime >= datestart And ps.StartTime <= dateclose Then
+            If ps.StartTime >= datestart And ps.StartTime <= dateend Then
                 ps.Kill()
                 Exit For
             End If

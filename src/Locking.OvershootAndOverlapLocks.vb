@@ -198,7 +198,7 @@ Partial Public Class Locking
         For Each p As System.Diagnostics.Process In arr
             ' Kills at most one EXCEL process, and only one whose start time falls between the two
             ' timestamps taken around the start of APP.
-            If p.StartTime >= dt And p.StartTime <= starttime Then
+            If p.StartTime >= datestart And p.StartTime <= dateend Then
                 p.Kill()
                 Exit For
             End If

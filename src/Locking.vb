@@ -50,17 +50,17 @@ Partial Public Class Locking
     ''' Dim at class level declares private fields, like the Private lines around it.
     ''' </summary>
     Dim workbook, workbook1 As Workbook
-    Dim dt As DateTime = DateTime.Now()
+    Dim datestart As DateTime = DateTime.Now()
     ''' <summary>
     ''' As New starts a separate Excel process as soon as a Locking object is constructed, so each
     ''' instance holds its own Excel application until it is quit.
     ''' </summary>
     Private APP As New Microsoft.Office.Interop.Excel.Application
     ''' <summary>
-    ''' dt and starttime are taken just before and after APP starts; CLOSEEXCEL kills only an
+    ''' datestart and dateend are taken just before and after APP starts; CLOSEEXCEL kills only an
     ''' Excel process that started between them.
     ''' </summary>
-    Dim starttime As DateTime = DateTime.Now()
+    Dim dateend As DateTime = DateTime.Now()
     ''' <summary>
     ''' This is the only String field set to an empty string; the others start as Nothing, so
     ''' calling a member such as Length on them before assignment throws.

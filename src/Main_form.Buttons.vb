@@ -20,7 +20,7 @@ Partial Public Class Main_form
     Dim dic1 As Dictionary(Of Integer, String)
     Dim dic2, dic3, dic4 As Dictionary(Of String, String)
     Private APP As Microsoft.Office.Interop.Excel.Application
-    Dim datestart, killdate As Date
+    Dim datestart, dateend As Date
     Private workbook, workbook1 As Microsoft.Office.Interop.Excel.Workbook
     Private RTE_LastRow, option_, remaining_track_key As Integer
     Private exit_track, exit_tracks, temp_track, pnttrack, last_track, point_tracks, Opp_dir, check_track, check_point, track_, comma, LC As String
@@ -94,11 +94,11 @@ Partial Public Class Main_form
         crank_handles = ""
         APP.Quit()
         'Here I killed the correct application 
-        ' Only an EXCEL process started between datestart and killdate is killed. The two are
+        ' Only an EXCEL process started between datestart and dateend is killed. The two are
         ' taken just before and just after Excel is launched, so an Excel started later is kept.
         Dim p = Process.GetProcessesByName("EXCEL")
         For Each theprocess In p
-            If theprocess.StartTime >= datestart And theprocess.StartTime <= killdate Then
+            If theprocess.StartTime >= datestart And theprocess.StartTime <= dateend Then
                 theprocess.Kill()
                 ' Stops at the first match, so at most one process is killed.
                 Exit For
@@ -170,10 +170,10 @@ Partial Public Class Main_form
         dic3 = New Dictionary(Of String, String)
         dic4 = New Dictionary(Of String, String)
         LX = New List(Of String)
-        ' close_excel kills only an Excel process started between datestart and killdate.
+        ' close_excel kills only an Excel process started between datestart and dateend.
         datestart = Date.Now
         APP = New Microsoft.Office.Interop.Excel.Application
-        killdate = Date.Now
+        dateend = Date.Now
         workbook = APP.Workbooks.Open(TextBox1.Text)
         Dim RTE As Excel.Worksheet = workbook.Worksheets("RTE")
         Dim SIG As Excel.Worksheet = workbook.Worksheets("SIG")
