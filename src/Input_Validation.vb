@@ -420,14 +420,14 @@ Public Class Input_Validation
                 ' goes to the Else branch and is checked as a whole track name, where "_" and
                 ' "END" are accepted.
                 If InStr(Track_name, ",") Then
-                    Dim mas = Split(Track_name, ",")
-                    For Each one In mas
+                    Dim items = Split(Track_name, ",")
+                    For Each item In items
                         ' A list item is a track, optionally followed by "WHEN" and positions
                         ' joined with "$", optionally followed by "#" and a from-track. Example:
                         ' "T5WHENA$B#T4" gives track "T5", positions "A" and "B", and from-track
                         ' "T4". An item of "END" skips the track check.
-                        temp = Split(one, "#")
-                        If InStr(one, "#") Then
+                        temp = Split(item, "#")
+                        If InStr(item, "#") Then
                             from_track = temp(1)
                         End If
                         If InStr(temp(0), "WHEN") Then

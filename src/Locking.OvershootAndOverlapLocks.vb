@@ -63,7 +63,6 @@ Partial Public Class Locking
         End If
         Dim Set_Route_Overshoot_Track As String
         Dim Check_Route_Overshoot_Track As String
-        Dim Set_Route_Overshoot_Track1 As String
         For Each Set_Route_Overshoot_Track In Split(Set_Route_overshoot_tracks, ",")
             If Set_Route_Overshoot_Track <> "" Then
                 ' Check_Route_tracks is not wrapped in commas here, so it must already hold
@@ -116,11 +115,11 @@ Partial Public Class Locking
                 End If
             End If
         Next
-        For Each Set_Route_Overshoot_Track1 In Split(Set_Route_overshoot_tracks, ",")
-            If Set_Route_Overshoot_Track1 <> "" Then
+        For Each Set_Route_Overshoot_Track In Split(Set_Route_overshoot_tracks, ",")
+            If Set_Route_Overshoot_Track <> "" Then
                 ' Covers pairs whose overshoot tracks overlap each other. It only applies to
                 ' routes not already recorded by the two loops above.
-                If InStr(Check_Route_overshoot_tracks + ",", "," + Set_Route_Overshoot_Track1 + ",") <> 0 And InStr("," + ON_MOVEMENT_SIDE_locks_route + ",", "," + Check_Route + ",") = 0 And InStr("," + OPPOSITE_SIDE_locks_route + ",", "," + Check_Route + ",") = 0 Then
+                If InStr(Check_Route_overshoot_tracks + ",", "," + Set_Route_Overshoot_Track + ",") <> 0 And InStr("," + ON_MOVEMENT_SIDE_locks_route + ",", "," + Check_Route + ",") = 0 And InStr("," + OPPOSITE_SIDE_locks_route + ",", "," + Check_Route + ",") = 0 Then
                     If Set_Route_Direction = Check_Route_Direction Then
                         ' For same-direction pairs, neither route's signal may be ahead of the
                         ' other.
